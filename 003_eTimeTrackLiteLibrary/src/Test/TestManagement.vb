@@ -1,0 +1,5 @@
+Namespace Test
+Public Class TestManagement
+
+End Class
+End Namespace
