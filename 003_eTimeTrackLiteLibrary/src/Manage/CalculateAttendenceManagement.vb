@@ -847,7 +847,7 @@ Namespace Manage
             Duration = objAttendanceLog.Duration
             If objAttendanceLog.LogRecords.Count > 0 Then
                 If objCategory.ConsiderFirstLastPunch Then
-                    Duration = Duration + Math.Abs(DateDiff(DateInterval.Minute, CDate(objAttendanceLog.LogRecords(0).LogDate.ToString("yyyy-MM-dd HH:mm")), CDate(objAttendanceLog.LogRecords(objAttendanceLog.LogRecords.Count - 1).LogDate.ToString("yyyy-MM-dd HH:mm"))))
+                    Duration = Duration + Math.Abs(DateDiff(DateInterval.Minute, CDate(CDate(objAttendanceLog.LogRecords(0).LogDate).ToString("yyyy-MM-dd HH:mm")), CDate(CDate(objAttendanceLog.LogRecords(objAttendanceLog.LogRecords.Count - 1).LogDate).ToString("yyyy-MM-dd HH:mm"))))
                 Else
                     Dim I2 As Integer
                     Dim J2 As Integer
@@ -874,7 +874,7 @@ Namespace Manage
                             If J2 = objAttendanceLog.LogRecords.Count Then
                                 J2 = J2 - 1
                             End If
-                            Duration = Duration + Math.Abs(DateDiff(DateInterval.Minute, CDate(objAttendanceLog.LogRecords(I2).LogDate.ToString("yyyy-MM-dd HH:mm")), CDate(objAttendanceLog.LogRecords(J2).LogDate.ToString("yyyy-MM-dd HH:mm"))))
+                            Duration = Duration + Math.Abs(DateDiff(DateInterval.Minute, CDate(CDate(objAttendanceLog.LogRecords(I2).LogDate).ToString("yyyy-MM-dd HH:mm")), CDate(CDate(objAttendanceLog.LogRecords(J2).LogDate).ToString("yyyy-MM-dd HH:mm"))))
                             I2 = J2
                         End If
                         I2 = I2 + 1

@@ -5,6 +5,7 @@ Imports eTimeTrackLiteLibrary.Utilities.CommonFunctions
 
 Namespace Manage
 Public Class DoorManagement
+    Inherits DatabaseConnection
     Public Shared Sub GetDoorDetailsById(ByRef objDoor As Door, ByRef objError As ErrorObj)
         Try
             Call setupDB()

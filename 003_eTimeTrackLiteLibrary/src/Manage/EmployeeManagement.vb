@@ -7,7 +7,7 @@ Imports eTimeTrackLiteLibrary.Utilities.CommonFunctions
 
 Namespace Manage
     Public Class EmployeeManagement
-        Inherits Data.DatabaseConnection
+        Inherits DatabaseConnection
 
         Public Shared Sub GetEmployeeLoginDetails(ByRef ObjEmployee As Employee, ByRef objError As ErrorObj)
             Try

@@ -7,7 +7,7 @@ Imports System.Data.SqlClient
 
 Namespace Manage
 Public Class SettingsManagement
-    Inherits Manage.DatabaseConnection
+    Inherits DatabaseConnection
 
 
     Public Shared Sub GetDBSettings(ByRef Provider As String, ByRef Server As String, ByRef DataSource As String, ByRef Authentication As String, ByRef IsPasswordProtected As Boolean, ByRef User As String, ByRef password As String, ByRef Port As String, ByRef Service As String, ByRef objError As Data.Common.ErrorObj)

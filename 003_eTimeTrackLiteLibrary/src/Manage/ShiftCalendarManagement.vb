@@ -4,7 +4,7 @@ Imports eTimeTrackLiteLibrary.Utilities
 #End Region
 Namespace Manage
 Public Class ShiftCalendarManagement
-    Inherits Manage.DatabaseConnection
+    Inherits DatabaseConnection
 
     Public Shared Sub AddShiftCalendar(ByRef objShiftCalendar As Master.ShiftCalendar, ByRef objError As Data.Common.ErrorObj)
         objError.Message = ValidateShiftCalendar(objShiftCalendar)
