@@ -188,6 +188,11 @@ create table torrania_MasterSettings (
     LastBackUpDate date not null default '1900-01-01'
 );
 
+create table WorkCodes (
+    WorkCode varchar(20) primary key,
+    WorKCodeName varchar(100) not null
+);
+
 -- The code names these two tables without their prefix as well.
 create view Employees as select * from torrania_Employees;
 create view Devices as select * from torrania_Devices;
