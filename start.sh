@@ -1,13 +1,16 @@
 #!/usr/bin/env bash
 # Starts the program: PostgreSQL (the database is created from db/schema.sql when it is missing),
 # the site (built into out/site when it is not there yet) on mono-fastcgi-server4 behind nginx.
-# Returns once http://127.0.0.1:8080/ answers. ./stop.sh ends them.
+# Returns once http://127.0.0.1:8080/ answers (SITE_PORT, FASTCGI_PORT and DB_NAME change the
+# defaults 8080, 9000 and etimetrack). ./stop.sh ends them.
 set -euo pipefail
 cd "$(dirname "$0")"
 ROOT=$(pwd)
 OUT=$ROOT/out
 SITE=$OUT/site
 DB_NAME=${DB_NAME:-etimetrack}
+SITE_PORT=${SITE_PORT:-8080}
+FASTCGI_PORT=${FASTCGI_PORT:-9000}
 DB_USER=etime
 DB_PASSWORD=etime
 mkdir -p "$OUT/logs" "$OUT/nginx"
@@ -33,19 +36,19 @@ if [ ! -f "$SITE/Settings.txt" ]; then
 fi
 
 if ! [ -f "$OUT/fastcgi.pid" ] || ! kill -0 "$(cat "$OUT/fastcgi.pid")" 2>/dev/null; then
-  MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$SITE" --socket=tcp:127.0.0.1:9000 \
+  MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$SITE" --socket=tcp:127.0.0.1:$FASTCGI_PORT \
     > "$OUT/logs/fastcgi.log" 2>&1 &
   echo $! > "$OUT/fastcgi.pid"
 fi
-sed "s#@SITE@#$SITE#g; s#@OUT@#$OUT#g" nginx.conf > "$OUT/nginx/nginx.conf"
+sed "s#@SITE@#$SITE#g; s#@OUT@#$OUT#g; s#@SITE_PORT@#$SITE_PORT#g; s#@FASTCGI_PORT@#$FASTCGI_PORT#g" nginx.conf > "$OUT/nginx/nginx.conf"
 if [ -f "$OUT/nginx/nginx.pid" ] && kill -0 "$(cat "$OUT/nginx/nginx.pid")" 2>/dev/null; then
   nginx -p "$OUT/nginx" -c "$OUT/nginx/nginx.conf" -s reload
 else
   nginx -p "$OUT/nginx" -c "$OUT/nginx/nginx.conf"
 fi
 for i in $(seq 1 120); do
-  code=$(curl -s -o /dev/null -w '%{http_code}' http://127.0.0.1:8080/Default.aspx || true)
-  case "$code" in 200|302) echo "site: http://127.0.0.1:8080/"; exit 0;; esac
+  code=$(curl -s -o /dev/null -w '%{http_code}' http://127.0.0.1:$SITE_PORT/Default.aspx || true)
+  case "$code" in 200|302) echo "site: http://127.0.0.1:$SITE_PORT/"; exit 0;; esac
   sleep 1
 done
 echo "the site did not answer; see $OUT/logs" >&2

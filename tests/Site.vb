@@ -9,7 +9,7 @@ Imports Npgsql
 ''' Settings.txt beside the test assembly so that library calls reach the same database.
 ''' </summary>
 Public Module Site
-    Public ReadOnly BaseUrl As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8080")
+    Public ReadOnly BaseUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("SITE_PORT"), "8080")
     Public ReadOnly ConnectionString As String = "Host=127.0.0.1;Port=5432;Username=etime;Password=etime;Database=" & If(Environment.GetEnvironmentVariable("DB_NAME"), "etimetrack")
 
     Sub New()
