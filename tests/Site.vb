@@ -107,6 +107,22 @@ Public Class Browser
         Return Html
     End Function
 
+    ''' <summary>The code the captcha of the last page shows.</summary>
+    Public Function CaptchaCode() As String
+        Return Regex.Match(Html, "class=""captcha-code""[^>]*>([^<]*)<").Groups(1).Value
+    End Function
+
+    ''' <summary>
+    ''' Logs in on Default.aspx as a user does (name, password, the captcha's code) and follows the
+    ''' redirects; returns the page it ends on. The schema's administrator is admin / admin.
+    ''' </summary>
+    Public Function Login(Optional user As String = "admin", Optional password As String = "admin", Optional code As String = Nothing) As String
+        [Get]("/Default.aspx")
+        Return PostBack(New Dictionary(Of String, String) From {
+            {"txt_LoginName", user}, {"Txt_Password", password},
+            {"CaptchaControl1", If(code, CaptchaCode())}, {"Btn_Ok", "Log in"}})
+    End Function
+
     ''' <summary>The form's input fields of the last page (hidden ones, text boxes, checked boxes, selected options).</summary>
     Public Function FormFields() As Dictionary(Of String, String)
         Dim fields As New Dictionary(Of String, String)
