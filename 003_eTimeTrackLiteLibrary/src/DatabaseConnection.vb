@@ -639,13 +639,13 @@ Public Class DatabaseConnection
 
     ''' <summary>
     ''' Rewrites Access-style SQL for the provider of the shared connection, not the provider of the
-    ''' command's own connection. SQL Server and Oracle get '#' date delimiters turned into quotes.
+    ''' command's own connection. SQL Server, Oracle and PostgreSQL get '#' date delimiters turned into quotes.
     ''' Oracle and PostgreSQL get two more rewrites: an empty literal '' becomes a single space ' ',
     ''' and the string concatenation 'del_'+ becomes 'del_' ||. For example, "SET Name='del_'+Name"
     ''' becomes "SET Name='del_' ||Name". Access text passes through unchanged.
     ''' </summary>
     Private Shared Function RefineQuery(ByVal SQLString As String) As String
-        If objOLEConnection.Provider = "sqloledb" Or objOLEConnection.Provider = "OraOLEDB.Oracle" Then
+        If objOLEConnection.Provider = "sqloledb" Or objOLEConnection.Provider = "OraOLEDB.Oracle" Or objOLEConnection.Provider = "PGNP.1" Then
             SQLString = ReplaceHashAfterWhere(SQLString)
         End If
         If objOLEConnection.Provider = "OraOLEDB.Oracle" Or objOLEConnection.Provider = "PGNP.1" Then

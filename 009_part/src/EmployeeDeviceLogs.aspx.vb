@@ -20,7 +20,7 @@ Partial Class Manage_EmployeeDeviceLogs
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         If Session("LoginUser") Is Nothing Then
-            Response.Write("<script type='text/javascript'>window.parent.location.href='./Default.aspx'</script>")
+            Response.Write("<script type='text/javascript'>window.parent.location.href='../Default.aspx'</script>")
         Else
             CheckPermission()
 

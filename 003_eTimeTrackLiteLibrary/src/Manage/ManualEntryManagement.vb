@@ -186,7 +186,7 @@ Public Class ManualEntryManagement
             rs.Close()
             Return IsValid
         Catch ex As Exception
-            Return ex.Message
+            Throw
         Finally
             UnloadDB()
         End Try
