@@ -82,7 +82,7 @@ Public Class Manage_DeviceUsers
         Dim ErrorObj As New ErrorObj
 
 
-        EmpFilterExpr = ""
+        EmpFilterExpr = " 1=0 " ' no one, when the device has no punches
 
         DeviceId = Request.QueryString("DeviceId")
 

@@ -748,7 +748,7 @@ Namespace Manage
                 MyFill(ObjOLECmd, ObjDataSet)
                 objdataview = ObjDataSet.Tables(0).DefaultView
             Catch ex As Exception
-                Return objError.Message = ex.Message
+                objError.Message = ex.Message
             Finally
                 UnloadDB(False)
             End Try
@@ -788,7 +788,7 @@ Namespace Manage
                 MyFill(ObjOLECmd, ObjDataSet)
                 objdataview = ObjDataSet.Tables(0).DefaultView
             Catch ex As Exception
-                Return objError.Message = ex.Message
+                objError.Message = ex.Message
             Finally
                 UnloadDB(False)
             End Try
