@@ -28,7 +28,7 @@
     </Templates>
   </obout:Grid>
   <p>
-    <asp:CheckBox ID="Chk_ListEmpWithBioDetails" runat="server" Text="List only employees with biometric details" Visible="false" />
+    <asp:CheckBox ID="Chk_ListEmpWithBioDetails" runat="server" Text="List only employees with biometric details" Checked="true" />
     <asp:DropDownList ID="drp_ToGroup" runat="server" Visible="false" />
     <asp:CheckBox ID="Chk_UserInfo" runat="server" Text="User information" Checked="true" Enabled="false" />
     <asp:CheckBox ID="chk_Card" runat="server" Text="Card" Checked="true" />
