@@ -57,7 +57,7 @@ Partial Public Class cdata
                         ReDim arr(length)
                         Dim sum As Integer = 0
                         Do While (sum < length)
-                            sum = sum + Request.InputStream.Read(arr, sum, 2048)
+                            sum = sum + Request.InputStream.Read(arr, sum, Math.Min(2048, length - sum))
                         Loop
 
                         Dim strData As String = System.Text.Encoding.ASCII.GetString(arr)
@@ -126,7 +126,7 @@ Partial Public Class cdata
                 Dim DeviceAllowed As Integer = 0
                 Dim DBActivationCode As String = ""
                 If objMasterSettings.LiecenecKey <> "" Then
-                    Dim LicenseKey As String = eTimeTrackLiteLibrary.Utilities.Encryption64.Decrypt(objMasterSettings.LiecenecKey, "ENCRYPTION_KEY_PLACEHOLDER")
+                    Dim LicenseKey As String = eTimeTrackLiteLibrary.Utilities.Encryption64.Decrypt(objMasterSettings.LiecenecKey, "CHANGEME")
                     DBActivationCode = LicenseKey.Split(";")(1)
                 End If
 
@@ -468,6 +468,7 @@ Partial Public Class cdata
             If rdr.Read() Then
                 Exit Sub
             End If
+            rdr.Close()
 
             cmd = New NpgsqlCommand(InsertQuery, connection)
             cmd.ExecuteNonQuery()

@@ -1767,6 +1767,8 @@ Namespace Manage
                     InsertEmployeeOleDbCommand.Connection = objOleDbConnection
                     InsertEmployeeOleDbCommand.CommandText = RefineQueryForWeb(InsertEmployeeOleDbCommand.CommandText, objOleDbConnection)
                     InsertEmployeeOleDbCommand.ExecuteScalar()
+                    EmployeeIdOleDbDataReader = EmployeeIdByDeviceCodeOleDbCommand.ExecuteReader()
+                    If EmployeeIdOleDbDataReader.Read() Then EmployeeId = EmployeeIdOleDbDataReader("EmployeeId")
                 End If
                 EmployeeIdOleDbDataReader.Close()
 

@@ -19,7 +19,7 @@ Public Class DeviceLogs
     Private mdevicedirection As String
 
     ''' <summary>
-    ''' A public field rather than a property. It alone decides what DeviceDirection returns.
+    ''' A public field rather than a property. It decides what DeviceDirection returns when no value was set.
     ''' </summary>
     Public PunchDirectionId As Integer
     Public Property DeviceId() As Integer
@@ -31,12 +31,12 @@ Public Class DeviceLogs
         End Set
     End Property
     ''' <summary>
-    ''' The getter uses only PunchDirectionId: 0 or 3 give "in", every other value gives "out". An
-    ''' unset PunchDirectionId is 0, so it reads "in". A value passed to the setter goes into a
-    ''' separate field that this getter does not read.
+    ''' The value given to the setter, when one was given; otherwise PunchDirectionId decides: 0 or
+    ''' 3 give "in", every other value gives "out" (an unset PunchDirectionId is 0, so it reads "in").
     ''' </summary>
     Public Property DeviceDirection() As String
         Get
+            If mdevicedirection <> "" Then Return mdevicedirection
             If PunchDirectionId = 0 Or PunchDirectionId = 3 Then
                 Return "in"
             Else
