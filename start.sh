@@ -26,6 +26,14 @@ if ! su postgres -c "psql -tAc \"select 1 from pg_database where datname='$DB_NA
   PGPASSWORD=$DB_PASSWORD psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U $DB_USER -d "$DB_NAME" -f db/schema.sql
 fi
 
+# MariaDB, when installed (.ci/run installs it): the "My Sql" target of the parallel database copy,
+# reached through ODBC; the same user, password and database name as above.
+if [ -x /etc/init.d/mariadb ]; then
+  mariadb-admin ping >/dev/null 2>&1 || /etc/init.d/mariadb start >/dev/null
+  mariadb -e "create user if not exists '$DB_USER'@'127.0.0.1' identified by '$DB_PASSWORD';
+    create database if not exists \`$DB_NAME\`; grant all on \`$DB_NAME\`.* to '$DB_USER'@'127.0.0.1'"
+fi
+
 # The site
 [ -f "$SITE/bin/App.dll" ] || dotnet build -nologo -v q 004_part/src/App.vbproj
 # Settings.txt in the format DatabaseConnection.SavePostgreSQLDBSettings writes: provider, server,
