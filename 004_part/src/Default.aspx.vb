@@ -113,8 +113,8 @@ Partial Public Class _Default
         Dim LicenseKey As String = ""
         ' The decrypted key is split on ";" and its second field is the licence key, so "a;b"
         ' gives "b". An empty key or one without ";" leaves LicenseKey as "".
-        If Not (CType(Session("MasterSettings"), MasterSettings).LiecenecKey = "") And Encryption64.Decrypt(CType(Session("MasterSettings"), MasterSettings).LiecenecKey, "<license-key-passphrase>").Contains(";") Then
-            Dim KeyArry() As String = Encryption64.Decrypt(CType(Session("MasterSettings"), MasterSettings).LiecenecKey, "<license-key-passphrase>").Split(";"c)
+        If Not (CType(Session("MasterSettings"), MasterSettings).LiecenecKey = "") And Encryption64.Decrypt(CType(Session("MasterSettings"), MasterSettings).LiecenecKey, "CHANGEME").Contains(";") Then
+            Dim KeyArry() As String = Encryption64.Decrypt(CType(Session("MasterSettings"), MasterSettings).LiecenecKey, "CHANGEME").Split(";"c)
             LicenseKey = KeyArry(1)
         End If
 

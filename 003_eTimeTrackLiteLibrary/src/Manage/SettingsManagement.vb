@@ -58,7 +58,7 @@ Public Class SettingsManagement
 
 
     End Sub
-    Public Shared Sub SavePostgreSQLSettings(ByVal Provider As String, ByVal Server As String, ByVal UserName As String, ByVal Password As String, ByVal Port As String, ByVal Service As String, ByRef objError As Data.Common.ErrorObj)
+    Public Shared Sub SavePostgreSQLSettings(ByVal Provider As String, ByVal Server As String, ByVal Port As String, ByVal Service As String, ByVal UserName As String, ByVal Password As String, ByRef objError As Data.Common.ErrorObj)
         Try
             If Server = "" Then
                 objError.Message = "Please enter server name"
@@ -72,7 +72,7 @@ Public Class SettingsManagement
                 objError.Message = "Please enter Database Service"
             End If
             If objError.Message <> "" Then Exit Sub
-            DatabaseConnection.SavePostgreSQLDBSettings(Provider, Server, UserName, Password, Port, Service)
+            DatabaseConnection.SavePostgreSQLDBSettings(Provider, Server, Port, Service, UserName, Password)
             DatabaseConnection.UnloadDB(True)
 
         Catch ex As Exception
