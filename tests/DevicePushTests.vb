@@ -96,55 +96,48 @@ Public Class DevicePushTests
         Dim target As New NpgsqlConnectionStringBuilder(Site.ConnectionString)
         target.Database &= "_parallel"
         If Site.Scalar("select count(1) from pg_database where datname=@p1", target.Database) = 0 Then Site.Execute("create database " & target.Database)
-        Dim table As String = Site.NewName("attlog_").ToLower()
-        Dim serial As String = DevicePollTests.AddDevice()
-        Dim pin As String = NewPin()
         Using conn As New NpgsqlConnection(target.ConnectionString)
-            conn.Open()
-            Call New NpgsqlCommand("create table " & table & "(EmpCode integer, PunchTime timestamp, Direction varchar(10), WorkCode integer)", conn).ExecuteNonQuery()
-            Try
-                SetParallelDatabase("PostgreSql", "5432", target.Database, table)
-
-                Assert.Equal("OK", Push(serial, "table=ATTLOG&Stamp=9003", Punch(pin, "2026-03-02 08:00:00", "0"), Punch(pin, "2026-03-02 17:00:00", "1", "3")))
-                Assert.Equal("OK", Push(serial, "table=ATTLOG&Stamp=9003", Punch(pin, "2026-03-02 17:00:00", "1", "3")))
-
-                Dim rows As New DataTable
-                rows.Load(New NpgsqlCommand("select EmpCode, PunchTime, Direction, WorkCode from " & table & " order by PunchTime", conn).ExecuteReader())
-                Assert.Equal(2, rows.Rows.Count)
-                Assert.Equal(New Object() {CInt(pin), New Date(2026, 3, 2, 8, 0, 0), "in", 0}, rows.Rows(0).ItemArray)
-                Assert.Equal(New Object() {CInt(pin), New Date(2026, 3, 2, 17, 0, 0), "out", 3}, rows.Rows(1).ItemArray)
-            Finally
-                Site.Execute("delete from torrania_ParallelDatabaseDetails")
-                Call New NpgsqlCommand("drop table " & table, conn).ExecuteNonQuery()
-            End Try
+            ParallelCopyWritesEachNewLogOnce(conn, "PostgreSql", "5432", target.Database, "integer, PunchTime timestamp")
         End Using
     End Sub
 
     <Fact>
     Public Sub ParallelCopy_ToMySqlThroughOdbc_WritesEachNewLogOnce()
         Dim database As String = If(Environment.GetEnvironmentVariable("DB_NAME"), "etimetrack")
+        Using conn As New OdbcConnection("DRIVER={MySQL ODBC 5.1 Driver};SERVER=127.0.0.1;Port=3306;DATABASE=" & database & ";UID=etime;PASSWORD=etime;")
+            ParallelCopyWritesEachNewLogOnce(conn, "My Sql", "3306", database, "int, PunchTime datetime")
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Makes a table in the target database, points the parallel database settings at it, pushes two
+    ''' punches and one of them again, and checks that the target holds each punch once.
+    ''' </summary>
+    Private Shared Sub ParallelCopyWritesEachNewLogOnce(conn As Common.DbConnection, type As String, port As String, database As String, columnTypes As String)
         Dim table As String = Site.NewName("attlog_").ToLower()
         Dim serial As String = DevicePollTests.AddDevice()
         Dim pin As String = NewPin()
-        Using conn As New OdbcConnection("DRIVER={MySQL ODBC 5.1 Driver};SERVER=127.0.0.1;Port=3306;DATABASE=" & database & ";UID=etime;PASSWORD=etime;")
-            conn.Open()
-            Call New OdbcCommand("create table " & table & "(EmpCode int, PunchTime datetime, Direction varchar(10), WorkCode int)", conn).ExecuteNonQuery()
-            Try
-                SetParallelDatabase("My Sql", "3306", database, table)
+        conn.Open()
+        Dim cmd = conn.CreateCommand()
+        cmd.CommandText = "create table " & table & "(EmpCode " & columnTypes & ", Direction varchar(10), WorkCode int)"
+        cmd.ExecuteNonQuery()
+        Try
+            SetParallelDatabase(type, port, database, table)
 
-                Assert.Equal("OK", Push(serial, "table=ATTLOG&Stamp=9004", Punch(pin, "2026-03-02 08:00:00", "0"), Punch(pin, "2026-03-02 17:00:00", "1", "3")))
-                Assert.Equal("OK", Push(serial, "table=ATTLOG&Stamp=9004", Punch(pin, "2026-03-02 17:00:00", "1", "3")))
+            Assert.Equal("OK", Push(serial, "table=ATTLOG&Stamp=9003", Punch(pin, "2026-03-02 08:00:00", "0"), Punch(pin, "2026-03-02 17:00:00", "1", "3")))
+            Assert.Equal("OK", Push(serial, "table=ATTLOG&Stamp=9003", Punch(pin, "2026-03-02 17:00:00", "1", "3")))
 
-                Dim rows As New DataTable
-                rows.Load(New OdbcCommand("select EmpCode, PunchTime, Direction, WorkCode from " & table & " order by PunchTime", conn).ExecuteReader())
-                Assert.Equal(2, rows.Rows.Count)
-                Assert.Equal(New Object() {CInt(pin), New Date(2026, 3, 2, 8, 0, 0), "in", 0}, rows.Rows(0).ItemArray)
-                Assert.Equal(New Object() {CInt(pin), New Date(2026, 3, 2, 17, 0, 0), "out", 3}, rows.Rows(1).ItemArray)
-            Finally
-                Site.Execute("delete from torrania_ParallelDatabaseDetails")
-                Call New OdbcCommand("drop table " & table, conn).ExecuteNonQuery()
-            End Try
-        End Using
+            Dim rows As New DataTable
+            cmd.CommandText = "select EmpCode, PunchTime, Direction, WorkCode from " & table & " order by PunchTime"
+            rows.Load(cmd.ExecuteReader())
+            Assert.Equal(2, rows.Rows.Count)
+            Assert.Equal(New Object() {CInt(pin), New Date(2026, 3, 2, 8, 0, 0), "in", 0}, rows.Rows(0).ItemArray)
+            Assert.Equal(New Object() {CInt(pin), New Date(2026, 3, 2, 17, 0, 0), "out", 3}, rows.Rows(1).ItemArray)
+        Finally
+            Site.Execute("delete from torrania_ParallelDatabaseDetails")
+            cmd.CommandText = "drop table " & table
+            cmd.ExecuteNonQuery()
+        End Try
     End Sub
 
     ' ---- Rules: which punches are stored, and how ----

@@ -27,43 +27,35 @@ Public Module Site
     End Function
 
     Public Function Scalar(sql As String, ParamArray values() As Object) As Object
-        Using conn As New NpgsqlConnection(ConnectionString)
-            conn.Open()
-            Using cmd As New NpgsqlCommand(sql, conn)
-                For i As Integer = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("p" & (i + 1), values(i))
-                Next
-                Return cmd.ExecuteScalar()
-            End Using
+        Using conn As New NpgsqlConnection(ConnectionString), cmd = Command(conn, sql, values)
+            Return cmd.ExecuteScalar()
         End Using
     End Function
 
     Public Function Rows(sql As String, ParamArray values() As Object) As DataTable
-        Using conn As New NpgsqlConnection(ConnectionString)
-            conn.Open()
-            Using cmd As New NpgsqlCommand(sql, conn)
-                For i As Integer = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("p" & (i + 1), values(i))
-                Next
-                Dim table As New DataTable
-                Using reader = cmd.ExecuteReader()
-                    table.Load(reader)
-                End Using
-                Return table
+        Using conn As New NpgsqlConnection(ConnectionString), cmd = Command(conn, sql, values)
+            Dim table As New DataTable
+            Using reader = cmd.ExecuteReader()
+                table.Load(reader)
             End Using
+            Return table
         End Using
     End Function
 
     Public Function Execute(sql As String, ParamArray values() As Object) As Integer
-        Using conn As New NpgsqlConnection(ConnectionString)
-            conn.Open()
-            Using cmd As New NpgsqlCommand(sql, conn)
-                For i As Integer = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("p" & (i + 1), values(i))
-                Next
-                Return cmd.ExecuteNonQuery()
-            End Using
+        Using conn As New NpgsqlConnection(ConnectionString), cmd = Command(conn, sql, values)
+            Return cmd.ExecuteNonQuery()
         End Using
+    End Function
+
+    ''' <summary>Opens the connection and gives a command with the values as @p1, @p2 and so on.</summary>
+    Private Function Command(conn As NpgsqlConnection, sql As String, values() As Object) As NpgsqlCommand
+        conn.Open()
+        Dim cmd As New NpgsqlCommand(sql, conn)
+        For i As Integer = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("p" & (i + 1), values(i))
+        Next
+        Return cmd
     End Function
 End Module
 
