@@ -83,29 +83,31 @@ Public Class DeviceUsersTests
     <Fact>
     Public Sub ChangePrivilege_QueuesTheUserWithTheNewPrivilegeAndStoredPassword()
         Dim serial = DevicePollTests.AddDevice()
-        Dim id As Integer
-        Dim code = AddEmployee(id, "C1", "4321", "2")
-        AddPunch(serial, code)
+        Dim id, noPasswordId As Integer
+        Dim code = AddEmployee(id, "C1", "4321", "2"), noPassword = AddEmployee(noPasswordId, "C3")
+        AddPunch(serial, code) : AddPunch(serial, noPassword)
         Dim browser = OpenDeviceUsers(serial)
 
-        browser.PostBack(New Dictionary(Of String, String) From {{"Dg_Employees$sel", GridRow(browser.Html, code)(0)}, {"drp_Privilage", "14"}, {"btn_Save", "Save"}})
+        browser.PostBack(New Dictionary(Of String, String) From {{"Dg_Employees$sel", GridRow(browser.Html, code)(0) & "," & GridRow(browser.Html, noPassword)(0)}, {"drp_Privilage", "14"}, {"btn_Save", "Save"}})
 
         Assert.Contains("alert('Command Added Successfully')", browser.Html)
-        Assert.Equal({"DATA USER PIN=" & code & vbTab & "Pri=14" & vbTab & "Passwd=4321"}, Polled(serial))
+        Assert.Equal({"DATA USER PIN=" & code & vbTab & "Pri=14" & vbTab & "Passwd=4321",
+            "DATA USER PIN=" & noPassword & vbTab & "Pri=14" & vbTab & "Passwd="}, Polled(serial))
     End Sub
 
     <Fact>
     Public Sub UpdateName_QueuesTheUserWithItsNameAndStoredPassword()
         Dim serial = DevicePollTests.AddDevice()
-        Dim id As Integer
-        Dim code = AddEmployee(id, "C2", "987", "1")
-        AddPunch(serial, code)
+        Dim id, noPasswordId As Integer
+        Dim code = AddEmployee(id, "C2", "987", "1"), noPassword = AddEmployee(noPasswordId, "C4")
+        AddPunch(serial, code) : AddPunch(serial, noPassword)
         Dim browser = OpenDeviceUsers(serial)
 
-        browser.PostBack(New Dictionary(Of String, String) From {{"Dg_Employees$sel", GridRow(browser.Html, code)(0)}, {"__EVENTTARGET", "lnk_UpdateName"}})
+        browser.PostBack(New Dictionary(Of String, String) From {{"Dg_Employees$sel", GridRow(browser.Html, code)(0) & "," & GridRow(browser.Html, noPassword)(0)}, {"__EVENTTARGET", "lnk_UpdateName"}})
 
         Assert.Contains("alert('Command Added Successfully')", browser.Html)
-        Assert.Equal({"DATA USER PIN=" & code & vbTab & "Name=Name " & code & vbTab & "Passwd=987"}, Polled(serial))
+        Assert.Equal({"DATA USER PIN=" & code & vbTab & "Name=Name " & code & vbTab & "Passwd=987",
+            "DATA USER PIN=" & noPassword & vbTab & "Name=Name " & noPassword & vbTab & "Passwd="}, Polled(serial))
     End Sub
 
     <Fact>

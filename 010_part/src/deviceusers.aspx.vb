@@ -158,7 +158,7 @@ Public Class Manage_DeviceUsers
         EmployeeManagement.GetEmployeeBioInfoByEmployeeDeviceCode(UserPin, EmployeeName, EmployeeEmail, EmployeeDevicePassword, ErrorObj)
 
         ErrorObj = New ErrorObj
-        DeviceCmd.DeviceCommand = "C:UniqueId:DATA USER PIN=" & UserPin & vbTab & "Pri=" & Privilege & vbTab & "Passwd=" & EmployeeDevicePassword & vbLf
+        DeviceCmd.DeviceCommand = "C:UniqueId:DATA USER PIN=" & UserPin & vbTab & "Pri=" & Privilege & vbTab & "Passwd=" & Trim(EmployeeDevicePassword) & vbLf
         DeviceCmd.Type = "Add User"
         MasterExecuteOn = "1900-01-01"
         ExecuteOn = Now.ToString("yyyy-MM-dd HH:mm")
@@ -204,7 +204,7 @@ Public Class Manage_DeviceUsers
         EmployeeManagement.GetEmployeeBioInfoByEmployeeDeviceCode(UserPin, EmployeeName, EmployeeEmail, EmployeeDevicePassword, ErrorObj)
 
         ErrorObj = New ErrorObj
-        DeviceCmd.DeviceCommand = "C:UniqueId:DATA USER PIN=" & UserPin & vbTab & "Name=" & UserName & vbTab & "Passwd=" & EmployeeDevicePassword & vbLf
+        DeviceCmd.DeviceCommand = "C:UniqueId:DATA USER PIN=" & UserPin & vbTab & "Name=" & UserName & vbTab & "Passwd=" & Trim(EmployeeDevicePassword) & vbLf
         DeviceCmd.Type = "Add User"
         MasterExecuteOn = "1900-01-01"
         ExecuteOn = Now.ToString("yyyy-MM-dd HH:mm")
