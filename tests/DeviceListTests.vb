@@ -34,10 +34,6 @@ Public Class DeviceListTests
         Return Regex.Match(b.Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">" & Regex.Escape(text) & "<").Groups(1).Value
     End Function
 
-    Private Shared Function DeviceId(serial As String) As Integer
-        Return CInt(Site.Scalar("select DeviceId from torrania_Devices where SerialNumber=@p1", serial))
-    End Function
-
     ''' <summary>Ticks the device's row and clicks the menu link, as the user does.</summary>
     Private Shared Function ClickMenu(serial As String, text As String) As Browser
         Dim b As Browser = OpenPage()
@@ -91,7 +87,7 @@ Public Class DeviceListTests
     <Fact>
     Public Sub Edit_UpdatesTheDeviceAndTheDirectionOfItsLogs()
         Dim serial As String = DevicePollTests.AddDevice()
-        Dim id As Integer = DeviceId(serial)
+        Dim id As Integer = DevicePollTests.DeviceId(serial)
         Site.Execute("insert into torrania_DeviceLogs(DeviceId, LogDate, UserId, Direction) values(@p1, now(), '1', 'in')", id)
         Dim b As Browser = OpenPage()
 
@@ -111,7 +107,7 @@ Public Class DeviceListTests
 
         ' The grid's Delete link: the page's client function puts the row's DeviceId in Hdn_DeviceId, then the grid posts.
         b.PostBack(New Dictionary(Of String, String) From {
-            {"Hdn_DeviceId", DeviceId(serial).ToString()}, {"__EVENTTARGET", "grid_Devices"}, {"__EVENTARGUMENT", "Delete:" & RowIndex(b, serial)}})
+            {"Hdn_DeviceId", DevicePollTests.DeviceId(serial).ToString()}, {"__EVENTTARGET", "grid_Devices"}, {"__EVENTARGUMENT", "Delete:" & RowIndex(b, serial)}})
 
         Assert.Contains("Device deleted successfully.", b.Html)
         Assert.DoesNotContain(serial, Grid(b))
@@ -195,7 +191,7 @@ Public Class DeviceListTests
 
         Dim b As Browser = ClickMenu(serial, "Upload Users")
 
-        Assert.EndsWith("/Manage/UploadUsersToDevice.aspx?DeviceId=" & DeviceId(serial) & "&SerialNumber=" & serial & "&DeviceName=" & serial, b.LastUrl)
+        Assert.EndsWith("/Manage/UploadUsersToDevice.aspx?DeviceId=" & DevicePollTests.DeviceId(serial) & "&SerialNumber=" & serial & "&DeviceName=" & serial, b.LastUrl)
     End Sub
 
     ' ---- The rules the jobs rest on ----
@@ -209,7 +205,7 @@ Public Class DeviceListTests
     Public Sub ValidateDevice_RefusesAnEmptyOrDuplicateNameOrSerial(fullName As String, serial As String, sameDevice As Boolean, expected As String)
         Dim existing As String = DevicePollTests.AddDevice()
         Dim device As New Device
-        device.DeviceId = If(sameDevice, DeviceId(existing), 0)
+        device.DeviceId = If(sameDevice, DevicePollTests.DeviceId(existing), 0)
         device.DeviceFName = If(fullName = "taken", "Test device " & existing, If(fullName = "new", Site.NewName("Door "), fullName))
         device.DeviceSName = If(sameDevice, existing, Site.NewName("S"))
         device.SerialNumber = If(serial = "taken", existing, If(serial = "new", Site.NewName("SN"), serial))
@@ -235,7 +231,7 @@ Public Class DeviceListTests
     <Fact>
     Public Sub Delete_ADeviceWithLogs_IsRefusedWithTheLibraryMessage()
         Dim serial As String = DevicePollTests.AddDevice()
-        Dim id As Integer = DeviceId(serial)
+        Dim id As Integer = DevicePollTests.DeviceId(serial)
         Site.Execute("insert into torrania_DeviceLogs(DeviceId, LogDate, UserId) values(@p1, now(), '1')", id)
         Dim b As Browser = OpenPage()
 

@@ -28,6 +28,10 @@ Public Class DevicePollTests
         Return serial
     End Function
 
+    Friend Shared Function DeviceId(serial As String) As Integer
+        Return CInt(Site.Scalar("select DeviceId from torrania_Devices where SerialNumber=@p1", serial))
+    End Function
+
     <Fact>
     Public Sub Poll_ReturnsQueuedCommandWithItsIdAndOk_AndUpdatesLastPing()
         Dim serial As String = AddDevice()

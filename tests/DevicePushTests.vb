@@ -53,7 +53,7 @@ Public Class DevicePushTests
         Assert.Equal("OK", answer)
         Dim rows = Logs(pin)
         Assert.Equal(2, rows.Rows.Count)
-        Assert.Equal(Site.Scalar("select DeviceId from torrania_Devices where SerialNumber=@p1", serial), rows.Rows(0)("DeviceId"))
+        Assert.Equal(DevicePollTests.DeviceId(serial), rows.Rows(0)("DeviceId"))
         Assert.Equal(New Date(2026, 3, 2, 8, 59, 0), rows.Rows(0)("LogDate"))
         Assert.Equal("in", rows.Rows(0)("Direction"))
         Assert.Equal("out", rows.Rows(1)("Direction"))

@@ -21,12 +21,8 @@ Public Class DeviceUsersTests
     End Sub
 
     Private Shared Sub AddPunch(serial As String, code As String)
-        Site.Execute("insert into torrania_DeviceLogs (DeviceId, LogDate, UserId, Direction) values (@p1, now(), @p2, 'in')", DeviceId(serial), code)
+        Site.Execute("insert into torrania_DeviceLogs (DeviceId, LogDate, UserId, Direction) values (@p1, now(), @p2, 'in')", DevicePollTests.DeviceId(serial), code)
     End Sub
-
-    Private Shared Function DeviceId(serial As String) As Integer
-        Return CInt(Site.Scalar("select DeviceId from torrania_Devices where SerialNumber=@p1", serial))
-    End Function
 
     ''' <summary>The command lines /iclock/getrequest hands the device, without their "C:id:" prefix.</summary>
     Private Shared Function Polled(serial As String) As String()
@@ -50,7 +46,7 @@ Public Class DeviceUsersTests
     Private Shared Function OpenDeviceUsers(serial As String) As Browser
         Dim browser As New Browser
         browser.Login()
-        browser.Get("/Manage/DeviceUsers.aspx?DeviceId=" & DeviceId(serial) & "&SerialNumber=" & serial)
+        browser.Get("/Manage/DeviceUsers.aspx?DeviceId=" & DevicePollTests.DeviceId(serial) & "&SerialNumber=" & serial)
         Return browser
     End Function
 
@@ -134,7 +130,7 @@ Public Class DeviceUsersTests
         Dim browser = OpenDeviceUsers(serial)
 
         browser.PostBack(New Dictionary(Of String, String) From {{"Dg_Employees$sel", GridRow(browser.Html, code1)(0) & "," & GridRow(browser.Html, code2)(0)},
-            {"drp_Device", DeviceId(target).ToString()}, {"btn_UploadUsers", "Upload"}})
+            {"drp_Device", DevicePollTests.DeviceId(target).ToString()}, {"btn_UploadUsers", "Upload"}})
 
         Assert.Contains("alert('Command Added Successfully.')", browser.Html)
         Assert.Equal({
@@ -149,7 +145,7 @@ Public Class DeviceUsersTests
     Private Shared Function OpenUploadUsers(serial As String) As Browser
         Dim browser As New Browser
         browser.Login()
-        browser.Get("/Manage/UploadUsersToDevice.aspx?DeviceId=" & DeviceId(serial) & "&SerialNumber=" & serial & "&DeviceName=" & serial)
+        browser.Get("/Manage/UploadUsersToDevice.aspx?DeviceId=" & DevicePollTests.DeviceId(serial) & "&SerialNumber=" & serial & "&DeviceName=" & serial)
         Return browser
     End Function
 
@@ -236,7 +232,7 @@ Public Class DeviceUsersTests
         Dim serial = DevicePollTests.AddDevice()
         Dim ds As New DataSet
         Dim err As New ErrorObj
-        DeviceManagement.GetDeviceUsersListByDeviceId(ds, " DeviceId=" & DeviceId(serial), err, " asc")
+        DeviceManagement.GetDeviceUsersListByDeviceId(ds, " DeviceId=" & DevicePollTests.DeviceId(serial), err, " asc")
         Assert.Equal("", err.Message)
         Assert.Equal(0, ds.Tables(0).Rows.Count)
 

@@ -38,7 +38,7 @@ Public Class MainMenuTests
     <Fact>
     Public Sub EveryPage_OpensForAdministrator()
         Dim serial As String = DevicePollTests.AddDevice()
-        Dim id = Site.Scalar("select DeviceId from torrania_Devices where SerialNumber=@p1", serial)
+        Dim id = DevicePollTests.DeviceId(serial)
         Dim browser As New Browser
         browser.Login()
 
