@@ -170,8 +170,8 @@ Public Class Category
     End Property
     Public Property EarlyGoingGraceTime() As String
         Get
-            If (IsDBNull(mEarlyGoingGraceTime)) Then
-                Return mEarlyGoingGraceTime = 0
+            If (IsDBNull(mEarlyGoingGraceTime) Or mEarlyGoingGraceTime = "") Then
+                Return "0"
             Else
 
                 Return mEarlyGoingGraceTime
