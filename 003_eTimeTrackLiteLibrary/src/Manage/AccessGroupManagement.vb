@@ -74,7 +74,8 @@ Public Class AccessGroupManagement
 
             MyExecuteNonQuery(Mycommand)
 
-            Mycommand1 = New OleDb.OleDbCommand("Select max(AccessGroupId) From AccessGroups")
+            Mycommand1 = New OleDb.OleDbCommand("Select max(AccessGroupId) From AccessGroups where AccessGroupName=?")
+            Mycommand1.Parameters.AddWithValue("@AccessGroupName", Trim(objAccessGroup.AccessGroupName))
 
             MyDatareader = MyExecuteReader(Mycommand1)
 
