@@ -402,7 +402,7 @@ Namespace Manage
                     Dim I As Integer = 0
                     While I < LocalDataset.Tables("HolidayDetails").Rows.Count
                         If Trim(LocalDataset.Tables("HolidayDetails").Rows(I).Item("HolidayGroups")) <> "" Then
-                            If LocalDataset.Tables("HolidayDetails").Rows(I).Item("HolidayGroups").ToString.Contains(HoliidayGroup) Then
+                            If System.Text.RegularExpressions.Regex.IsMatch(LocalDataset.Tables("HolidayDetails").Rows(I).Item("HolidayGroups").ToString, "(?<!\d)" & HoliidayGroup & "(?!\d)") Then
                                 ObjAttendanceLog.Holiday = 1
                                 Exit While
                             End If
@@ -733,8 +733,8 @@ Namespace Manage
             ListHavingAllLogs = New ArrayList
             ObjdataView1 = New DataView(LocalDataset.Tables("LogRecords"), " logDate >=#" & begintime.ToString("yyyy-MM-dd HH:mm") & "# and logDate <= #" & Endtime.ToString("yyyy-MM-dd HH:mm") & "#", "Logdate asc", DataViewRowState.CurrentRows)
             While I < ObjdataView1.Count
-                If IsDBNull(LocalDataset.Tables("LogRecords").Rows(I).Item("Direction")) Then
-                    LocalDataset.Tables("LogRecords").Rows(I).Item("Direction") = ""
+                If IsDBNull(ObjdataView1.Item(I).Item("Direction")) Then
+                    ObjdataView1.Item(I).Row.Item("Direction") = ""
                 End If
                 Dim PunchRecord As logs
                 PunchRecord = New logs
@@ -951,8 +951,8 @@ Namespace Manage
                                 tmpPunchRecord.Direction = "in"
                                 tmpPunchRecord.DeviceSName = "SE"
                                 PunchDetailOfDiffShift.Add(tmpPunchRecord)
-                                PunchDetailOfDiffShift.Add(objAttendanceLog.LogRecords(EmployeeAttendanceLogsI))
                             End If
+                            PunchDetailOfDiffShift.Add(objAttendanceLog.LogRecords(EmployeeAttendanceLogsI))
                         End If
                     Else
                         PunchDetailOfDiffShift.Add(objAttendanceLog.LogRecords(EmployeeAttendanceLogsI))
@@ -1482,6 +1482,7 @@ Namespace Manage
                     If dr.RecordsAffected = 0 Then
                         MoreRecords = False
                     End If
+                    dr.Close()
                 End While
             Catch ex As Exception
                 objError.Message = ex.Message
@@ -1511,6 +1512,7 @@ Namespace Manage
                     If dr.RecordsAffected = 0 Then
                         MoreRecords = False
                     End If
+                    dr.Close()
                 End While
             Catch ex As Exception
                 objError.Message = ex.Message
