@@ -85,9 +85,11 @@ Namespace Manage
                 AddTextParameter(myCommand, objCategory.AbsentDayType)
                 MyExecuteNonQuery(myCommand)
 
-                ' This reads back the highest CategoryId in the table and stores it on
-                ' objCategory. If no row is read, CategoryId keeps its previous value.
-                Dim myCommand2 As New OleDbCommand("Select max(CategoryId) From Categories")
+                ' This reads back the highest CategoryId among the rows with the full name just
+                ' stored and stores it on objCategory. If no row is read, CategoryId keeps its
+                ' previous value.
+                Dim myCommand2 As New OleDbCommand("Select max(CategoryId) From Categories where CategoryFName=?")
+                AddTextParameter(myCommand2, Trim(objCategory.CategoryFName))
                 Dim dr As OleDbDataReader
                 dr = MyExecuteReader(myCommand2)
 
