@@ -17,7 +17,10 @@ Public Class CompanyDepartmentShiftManagement
             Dim cmd As New OleDb.OleDbCommand("Insert into CompanyDepartmentShifts(CompanyId,DepartmentId,FromDate,ToDate,ShiftId,ShiftType,LastModifiedDate) values('" & objCompanyDepartmentShift.CompanyId & "','" & objCompanyDepartmentShift.DepartmentId & "','" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "','" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "','" & objCompanyDepartmentShift.ShiftId & "',?,'" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "')")
             cmd.Parameters.AddWithValue("@ShiftType", objCompanyDepartmentShift.ShiftType & "")
             Call MyExecuteNonQuery(cmd)
-            Dim cmdMax As New OleDb.OleDbCommand("Select max(CompanyDepartmentShiftId) From CompanyDepartmentShifts")
+            Dim cmdMax As New OleDb.OleDbCommand("Select max(CompanyDepartmentShiftId) From CompanyDepartmentShifts where CompanyId=? and DepartmentId=? and FromDate=?")
+            cmdMax.Parameters.AddWithValue("@CompanyId", objCompanyDepartmentShift.CompanyId)
+            cmdMax.Parameters.AddWithValue("@DepartmentId", objCompanyDepartmentShift.DepartmentId)
+            cmdMax.Parameters.AddWithValue("@FromDate", objCompanyDepartmentShift.FromDate.Date)
             Dim ObjDataReader As OleDbDataReader
             ObjDataReader = MyExecuteReader(cmdMax)
             If (ObjDataReader.Read = True) Then
