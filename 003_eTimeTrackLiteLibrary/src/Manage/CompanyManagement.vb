@@ -34,9 +34,10 @@ Namespace Manage
                 cmd.Parameters.AddWithValue("@CompanyeMail", If(objCompany.CompanyeMail, ""))
                 cmd.Parameters.AddWithValue("@CompanyWebsite", If(objCompany.CompanyWebsite, ""))
                 MyExecuteNonQuery(cmd)
-                ' The new id is read back as the highest CompanyId and written into the ByRef
-                ' objCompany for the caller.
-                cmd3 = New OleDbCommand("Select max(CompanyId) From Companies")
+                ' The new id is read back as the highest CompanyId with the full name just stored
+                ' and written into the ByRef objCompany for the caller.
+                cmd3 = New OleDbCommand("Select max(CompanyId) From Companies where CompanyFName=?")
+                cmd3.Parameters.AddWithValue("@CompanyFName", Trim(objCompany.CompanyFName))
                 dataRdr = MyExecuteReader(cmd3)
                 If dataRdr.Read Then
                     objCompany.CompanyId = dataRdr.Item(0)
@@ -217,9 +218,9 @@ Namespace Manage
             Return String.Join(",", placeholders)
         End Function
         ''' <summary>
-        ''' The result is untyped: a Boolean when the company is found, "" when it is not, and the
-        ''' exception text on failure. There is no RecordStatus filter, so soft-deleted companies
-        ''' are answered too.
+        ''' The result is untyped: a Boolean when the company is found, "" when it is not or on
+        ''' failure, with the exception text in objError.Message. There is no RecordStatus
+        ''' filter, so soft-deleted companies are answered too.
         ''' </summary>
         Shared Function CheckCompanyIsVisibleOrNot(ByVal companyId As Integer, ByRef objError As Data.Common.ErrorObj)
             Dim objcmd As OleDbCommand
@@ -232,7 +233,8 @@ Namespace Manage
                     Return CBool(objds("CompanyIsVisible"))
                 End If
             Catch ex As Exception
-                Return ex.Message
+                objError.Message = ex.Message
+                Return ""
             Finally
                 UnloadDB()
             End Try
