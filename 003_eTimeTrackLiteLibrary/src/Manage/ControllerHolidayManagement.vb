@@ -131,7 +131,7 @@ Public Class ControllerHolidayManagement
                 ' A clash on either the name or the date with another active row fails; excluding
                 ' the holiday's own id lets an update keep its values.
                 mOleDbCommand = New OleDbCommand("Select HolidayId From ControllerHolidays where ((HolidayName =?) or (HolidayDate=? )) and HolidayId<>" & objHoliday.HolidayId & " and  RecordStatus = 1")
-                mOleDbCommand.Parameters.AddWithValue("@HolidayName", objHoliday.HolidayName)
+                mOleDbCommand.Parameters.AddWithValue("@HolidayName", Trim(objHoliday.HolidayName))
                 mOleDbCommand.Parameters.AddWithValue("@HolidayDate", "" & objHoliday.HolidayDate)
                 Dim mrReader As OleDbDataReader
                 mrReader = MyExecuteReader(mOleDbCommand)
