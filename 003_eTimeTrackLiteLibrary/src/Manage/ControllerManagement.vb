@@ -77,7 +77,9 @@ Public Class ControllerManagement
             myReader = MyExecuteReader(objCmd)
 
             If myReader.Read Then LastLogDownloadDate = myReader("LastLogDownloadDate")
+            myReader.Close()
         Catch ex As Exception
+            objError.Message = ex.Message
         End Try
     End Sub
     Public Shared Sub GetControllerListForLogs(ByRef arrControllerList As ArrayList, ByRef objError As ErrorObj)
