@@ -22,7 +22,8 @@ Namespace Manage
                 Dim objDepartmentAddCmd As New OleDbCommand("Insert into Departments(DepartmentFName,DepartmentSname,Description) values('" + Replace(Trim(objDepartment.DepartmentFullName), "'", "''") + "','" + Replace(Trim(objDepartment.DepartmentShortName), "'", "''") + "','" + Replace(Trim(objDepartment.Description), "'", "''") + "')")
                 MyExecuteNonQuery(objDepartmentAddCmd)
 
-                Dim IdentityCmd As New OleDbCommand("Select max(DepartmentId) From Departments")
+                Dim IdentityCmd As New OleDbCommand("Select max(DepartmentId) From Departments where DepartmentFName=?")
+                IdentityCmd.Parameters.AddWithValue("@DepartmentFName", Trim(objDepartment.DepartmentFullName))
                 Dim IdentityDR As OleDbDataReader = MyExecuteReader(IdentityCmd)
                 If IdentityDR.Read Then
                     objDepartment.DepartmentId = IdentityDR(0)
@@ -144,7 +145,7 @@ Namespace Manage
 
             If (Trim(objDepartment.DepartmentFullName) = "") Then
                 Return "Please enter Department Name."
-            ElseIf (objDepartment.DepartmentShortName = "") Then
+            ElseIf (Trim(objDepartment.DepartmentShortName) = "") Then
                 Return "Please enter Short Name."
             ElseIf CommonFunctions.CheckSpecialCharacters(objDepartment.DepartmentFullName) Then
                 Return "Special characters are not allowed. [  ] ' ! @ % #"
