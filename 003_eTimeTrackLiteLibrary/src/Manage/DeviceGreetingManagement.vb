@@ -146,7 +146,7 @@ Namespace Manage
                 DatabaseConnection.MyFill(Objcmd, objds)
                 objdataview = objds.Tables(0).DefaultView
             Catch ex As Exception
-
+                objError.Message = ex.Message
             Finally
             End Try
         End Sub
@@ -211,7 +211,7 @@ Namespace Manage
 
         Public Shared Function ValidateDeviceGreeting(ByVal objGreeting As DeviceGreeting) As String
 
-            If objGreeting.ValidMinutes = 0 Then
+            If objGreeting.ValidMinutes <= 0 Then
                 Return "Please enter Valid Mins with greater than 0."
             ElseIf (Trim(objGreeting.Content) = "") Then
                 Return "Please enter greeting content."
