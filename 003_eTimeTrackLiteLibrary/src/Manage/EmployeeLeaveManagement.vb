@@ -40,8 +40,10 @@ Public Class EmployeeLeaveManagement
             ' employee, leave type and year changes that row instead of adding another.
             If objdr.Read() Then
                 Dim objcmd1 As New OleDbCommand("Update EmployeeLeaves set AllowedLeaves=" & AllowedLeaves & " where EmployeeLeavesId=" & objdr("EmployeeLeavesId"))
+                objdr.Close()
                 MyExecuteNonQuery(objcmd1)
             Else
+                objdr.Close()
                 Dim objcmd2 As New OleDbCommand("Insert into EmployeeLeaves(EmployeeId,LeaveTypeId,LeaveYear,AllowedLeaves) values(" & EmployeeId & "," & LeaveTypeId & "," & CInt(Year) & "," & AllowedLeaves & ")")
                 MyExecuteNonQuery(objcmd2)
             End If
@@ -66,8 +68,10 @@ Public Class EmployeeLeaveManagement
                 objdr = MyExecuteReader(objcmd)
                 If objdr.Read() Then
                     Dim objcmd1 As New OleDbCommand("Update EmployeeLeaves set AllowedLeaves=" & AllowedLeaves & " where EmployeeLeavesId=" & objdr("EmployeeLeavesId"))
+                    objdr.Close()
                     MyExecuteNonQuery(objcmd1)
                 Else
+                    objdr.Close()
                     Dim objcmd2 As New OleDbCommand("Insert into EmployeeLeaves(EmployeeId,LeaveTypeId,LeaveYear,AllowedLeaves) values(" & arrEmployeeId(index) & "," & arrLeaveTypeId(index) & "," & CInt(Year) & "," & AllowedLeaves & ")")
                     MyExecuteNonQuery(objcmd2)
                 End If
@@ -98,6 +102,7 @@ Public Class EmployeeLeaveManagement
                 dtVal = DateAdd(DateInterval.Day, -1, DateAdd(DateInterval.Year, 1, CDate(DateStartStr)))
                 DateEndStr = dtVal.ToString("yyyy-MM-dd")
             End If
+            objdr.Close()
             ' Only leaves that start or end inside the attendance year are matched.
             Dim vwwhere As String = "EmployeeId =" & EmployeeId & " and (FromDate Between #" & DateStartStr & "# And #" & DateEndStr & "# or ToDate  between #" & DateStartStr & "# And #" & DateEndStr & "#)"
             Dim cmdFetchLeavesEmployeeWise As New OleDbCommand
