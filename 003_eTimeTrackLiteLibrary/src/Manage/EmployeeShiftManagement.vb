@@ -182,6 +182,7 @@ Namespace Manage
                 MyFill(objDa, ds)
                 objdataview = ds.Tables(0).DefaultView
             Catch ex As Exception
+                objError.Message = ex.Message
             Finally
             End Try
         End Sub
