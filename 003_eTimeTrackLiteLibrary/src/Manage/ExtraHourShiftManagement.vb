@@ -196,7 +196,7 @@ Public Class ExtraHourShiftManagement
                 command.CommandText = "select * from  ( " + vw_MultiShiftDetails + " )  a " _
                                            + " where Companies_1.CompanyId In(" + ObjCompanyIdList _
                                            + ") and Companies.CompanyId In(" + ObjCompanyIdList + ") and Companies.CompanyIsVisible<>" _
-                                           & CInt(AccessI) & " And Companies_1.CompanyIsVisible<>" & CInt(AccessI) & " and" + FilterExperession + ""
+                                           & CInt(AccessI) & " And Companies_1.CompanyIsVisible<>" & CInt(AccessI) & " and " + FilterExperession + ""
             Else
                 command.CommandText = "select * from  ( " + vw_MultiShiftDetails + " )  a " _
                                   + " where Companies_1.CompanyId In(" + ObjCompanyIdList _
