@@ -197,7 +197,7 @@ Namespace Manage
                 i = 0
                 While i < ObjFirstCard.EmplyeeIdList.Count
                     Dim objcmd As OleDbCommand
-                    objcmd = New OleDbCommand("Update FirstCardMembers set RecordStatus=0   where EmployeeId =" & ObjFirstCard.EmplyeeIdList(i) & " and FirstCardId= " & ObjFirstCard.FirstCardId & "")
+                    objcmd = New OleDbCommand("Update FirstCardMembers set RecordStatus=0   where EmployeeId =" & CType(ObjFirstCard.EmplyeeIdList(i), Employee).EmployeeId & " and FirstCardId= " & ObjFirstCard.FirstCardId & "")
                     Call MyExecuteNonQuery(objcmd)
                     i = i + 1
                 End While
