@@ -33,7 +33,9 @@ Namespace Manage
                                                  Replace(Trim(objHoliday.HolidayName), "'", "''") & "','" & objHoliday.CompanyId & "','" & CDate(objHoliday.HolidayDate).ToString("yyyy-MM-dd") & "','" & Replace(Trim(objHoliday.Description), "'", "''") & "','" & Replace(Trim(objHoliday.HolidayGroups), "'", "''") & "')")
                 MyExecuteNonQuery(objCmdInsert)
 
-                objCmdSelect = New OleDbCommand("Select max(HolidayId) From Holidays")
+                objCmdSelect = New OleDbCommand("Select max(HolidayId) From Holidays where CompanyId=? and HolidayDate=?")
+                objCmdSelect.Parameters.AddWithValue("@CompanyId", objHoliday.CompanyId)
+                objCmdSelect.Parameters.AddWithValue("@HolidayDate", CDate(objHoliday.HolidayDate).Date)
                 objRs = MyExecuteReader(objCmdSelect)
                 If objRs.Read Then objHoliday.HolidayId = CInt(objRs(0))
 
