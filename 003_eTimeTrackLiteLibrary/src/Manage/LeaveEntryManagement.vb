@@ -95,7 +95,17 @@ Public Class LeaveEntryManagement
                         End If
                     Next
 
-                    If LeaveTaken + System.Math.Abs(DateDiff(DateInterval.Day, objLeaveEntry.FromDate, objLeaveEntry.ToDate)) + 1 <= LeaveLimit Then
+                    Leave = System.Math.Abs(DateDiff(DateInterval.Day, objLeaveEntry.FromDate, objLeaveEntry.ToDate)) + 1
+
+                    If objLeaveEntry.LeaveStatus = "HalfDay" Then
+                        Leave = Leave / 2
+                    ElseIf objLeaveEntry.LeaveStatus = "QuarterDay" Then
+                        Leave = Leave / 4
+                    ElseIf objLeaveEntry.LeaveStatus = "3/4Day" Then
+                        Leave = Leave * 0.75
+                    End If
+
+                    If LeaveTaken + Leave <= LeaveLimit Then
                         objError.Message = CheckLeaveEntry(objLeaveEntry)
 
 
@@ -233,7 +243,7 @@ Public Class LeaveEntryManagement
             setupDB()
 
             Dim objOleDbCommand As New OleDbCommand
-            objOleDbCommand.CommandText = "select * from  ( " & vw_LeaveEntries & " )  a  where " & "Companies.CompanyId In(" & ObjCompanyIdList & ")"
+            objOleDbCommand.CommandText = "select * from  ( " & vw_LeaveEntries & " )  a  where " & "CompanyId In(" & ObjCompanyIdList & ")"
             Dim objDataset As New DataSet
             MyFill(objOleDbCommand, objDataset)
             objdataview = objDataset.Tables(0).DefaultView
@@ -321,7 +331,7 @@ Public Class LeaveEntryManagement
 
 
             Dim s As String
-            Dim objOleDbCommand4 As New OleDbCommand("Select LeaveEntryId,ToDate,LeaveTypeId,LeaveStatus,IsApproved,ApprovedBy From LeaveEntries Where FromDate  <= #" & objLeaveEntry.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >=#" & objLeaveEntry.ToDate.ToString("yyyy-MM-dd") & "#  and EmployeeId=? and LeaveEntryId<>" & objLeaveEntry.LeaveEntryId & "")
+            Dim objOleDbCommand4 As New OleDbCommand("Select LeaveEntryId,ToDate,LeaveTypeId,LeaveStatus,IsApproved,ApprovedBy,Remarks From LeaveEntries Where FromDate  <= #" & objLeaveEntry.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >=#" & objLeaveEntry.ToDate.ToString("yyyy-MM-dd") & "#  and EmployeeId=? and LeaveEntryId<>" & objLeaveEntry.LeaveEntryId & "")
             AddTextParameter(objOleDbCommand4, objLeaveEntry.EmployeeId)
             Dim objOleDbDatareader3 As OleDbDataReader = MyExecuteReader(objOleDbCommand4)
 
@@ -333,7 +343,7 @@ Public Class LeaveEntryManagement
                 AddTextParameter(objOleDbCommand5, objOleDbDatareader3("LeaveStatus"))
                 AddTextParameter(objOleDbCommand5, objLeaveEntry.EmployeeId)
                 AddTextParameter(objOleDbCommand5, objOleDbDatareader3("ApprovedBy"))
-                AddTextParameter(objOleDbCommand5, objLeaveEntry.Remarks)
+                AddTextParameter(objOleDbCommand5, objOleDbDatareader3("Remarks"))
 
                 MyExecuteNonQuery(objOleDbCommand5)
 
@@ -432,8 +442,8 @@ Public Class LeaveEntryManagement
                             MyExecuteNonQuery(objOleDbCommand1)
                             Dim objOleDbCommand2 As New OleDbCommand("Insert into LeaveEntries(LeaveTypeId,LeaveStatus,EmployeeId,FromDate,ToDate,IsApproved,ApprovedBy,Remarks) values(?,?,'" & _
                                                                      objLeaveEntry.EmployeeId & "','" & _
-                                                                     objLeaveEntry.FromDate & "','" & _
-                                                                     DateAdd(DateInterval.Day, -1, LeaveDate) & "','" & _
+                                                                     objLeaveEntry.FromDate.ToString("yyyy-MM-dd") & "','" & _
+                                                                     DateAdd(DateInterval.Day, -1, LeaveDate).ToString("yyyy-MM-dd") & "','" & _
                                                                      CInt(objLeaveEntry.IsApproved) & "',?,?)")
                             AddTextParameter(objOleDbCommand2, objLeaveEntry.LeaveTypeId)
                             AddTextParameter(objOleDbCommand2, objLeaveEntry.LeaveStatus)
