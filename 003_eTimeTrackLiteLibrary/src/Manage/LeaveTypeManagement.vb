@@ -43,10 +43,11 @@ Namespace Manage
                 objCommand.Parameters.AddWithValue("?", If(objLeaveType.YearlyLimit, ""))
                 objCommand.Parameters.AddWithValue("?", If(objLeaveType.Description, ""))
                 MyExecuteNonQuery(objCommand)
-                ' The highest LeaveTypeId in the table is taken as the id of the row just
-                ' inserted. It is written back through the ByRef objLeaveType so the caller sees
-                ' it.
-                objCommand = New OleDb.OleDbCommand("Select max(LeaveTypeId) From LeaveTypes")
+                ' The highest LeaveTypeId with the full name just stored is taken as the id of the
+                ' row just inserted. It is written back through the ByRef objLeaveType so the
+                ' caller sees it.
+                objCommand = New OleDb.OleDbCommand("Select max(LeaveTypeId) From LeaveTypes where LeaveTypeFName=?")
+                objCommand.Parameters.AddWithValue("?", Trim(objLeaveType.LeaveTypeFName))
                 objReader = MyExecuteReader(objCommand)
                 If objReader.Read Then
                     objLeaveType.LeaveTypeId = objReader(0)
