@@ -92,7 +92,7 @@ Public Class MailManagement
             Else
                 SMTPserver.EnableSsl = False
             End If
-            SMTPUserInfo = New System.Net.NetworkCredential(ObjMailDetails.email, Decrypt(ObjMailDetails.SMTPPassword, "CHANGE_ME_KEY"))
+            SMTPUserInfo = New System.Net.NetworkCredential(Trim(ObjMailDetails.SMTPUserName), Decrypt(ObjMailDetails.SMTPPassword, "CHANGE_ME_KEY"))
             SMTPserver.Credentials = SMTPUserInfo
             MailMessage = New System.Net.Mail.MailMessage(ObjMailDetails.email, toMail)
             With MailMessage
