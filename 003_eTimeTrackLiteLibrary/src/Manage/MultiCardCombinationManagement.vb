@@ -53,7 +53,7 @@ Public Class MultiCardCombinationManagement
             ' is compared the same way. Only active rows count, so a name used only by deleted
             ' rows is free again. Quotes are doubled, so O'Neil becomes O''Neil inside the
             ' literal.
-            Dim mycmd As New OleDbCommand("Select MultiCardCombinationId From MultiCardCombinations where MultiCardCombinationName='" & Replace(objMultiCardCombination.MultiCardCombinationName, "'", "''") & "' and MultiCardCombinationId <>" & objMultiCardCombination.MultiCardCombinationId & " and  RecordStatus = 1")
+            Dim mycmd As New OleDbCommand("Select MultiCardCombinationId From MultiCardCombinations where MultiCardCombinationName='" & Replace(Trim(objMultiCardCombination.MultiCardCombinationName), "'", "''") & "' and MultiCardCombinationId <>" & objMultiCardCombination.MultiCardCombinationId & " and  RecordStatus = 1")
             rdr = MyExecuteReader(mycmd)
 
             If rdr.Read() Then
