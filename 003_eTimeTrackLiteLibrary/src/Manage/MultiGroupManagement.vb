@@ -181,7 +181,7 @@ Public Class MultiGroupManagement
             Dim rdr As OleDbDataReader
             ' Follows the same duplicate rule as combinations: excluding its own id lets an update
             ' keep its name, and only active rows count.
-            Dim mycmd As New OleDbCommand("Select MultiGroupId From MultiGroups where MultiGroupName='" & Replace(objMultiGroup.MultiGroupName, "'", "''") & "'  and MultiGroupId <>" & objMultiGroup.MultiGroupId & " and  RecordStatus = 1")
+            Dim mycmd As New OleDbCommand("Select MultiGroupId From MultiGroups where MultiGroupName='" & Replace(Trim(objMultiGroup.MultiGroupName), "'", "''") & "'  and MultiGroupId <>" & objMultiGroup.MultiGroupId & " and  RecordStatus = 1")
             rdr = DatabaseConnection.MyExecuteReader(mycmd)
             If rdr.Read() Then
                 ValidateMultiGroup = "Multi Group already exists."
