@@ -233,27 +233,6 @@ Namespace Manage
                     Case "]"
                         sqrbracescount -= 1
                         unary = False
-                        If lcount < 0 Then
-                            ' Error texts expand every capital B, H, D and C to Basic, HRA, DA and
-                            ' Conveyance, so the shown formula can differ from the input. Each
-                            ' message is appended after a new line, so one evaluation can collect
-                            ' several.
-                            objError.Message = objError.Message & System.Environment.NewLine & "Too many close parentheses ) in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
-
-                            GoTo EARLYOUT
-                        End If
-                        If bracescount < 0 Then
-                            objError.Message = objError.Message & System.Environment.NewLine & "Too many close parentheses } in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
-
-                            GoTo EARLYOUT
-
-                        End If
-                        If sqrbracescount < 0 Then
-                            objError.Message = objError.Message & System.Environment.NewLine & "Too many close parentheses ] in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
-
-                            GoTo EARLYOUT
-
-                        End If
                     Case Else
                         ' Operators inside any bracket pair are skipped here. The three bracket
                         ' kinds are counted separately.
@@ -299,6 +278,27 @@ Namespace Manage
                             End If
                         End If
                 End Select
+                If lcount < 0 Then
+                    ' Error texts expand every capital B, H, D and C to Basic, HRA, DA and
+                    ' Conveyance, so the shown formula can differ from the input. Each
+                    ' message is appended after a new line, so one evaluation can collect
+                    ' several.
+                    objError.Message = objError.Message & System.Environment.NewLine & "Too many close parentheses ) in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
+
+                    GoTo EARLYOUT
+                End If
+                If bracescount < 0 Then
+                    objError.Message = objError.Message & System.Environment.NewLine & "Too many close parentheses } in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
+
+                    GoTo EARLYOUT
+
+                End If
+                If sqrbracescount < 0 Then
+                    objError.Message = objError.Message & System.Environment.NewLine & "Too many close parentheses ] in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
+
+                    GoTo EARLYOUT
+
+                End If
                 ' Records whether the character just read leaves the next "+" or "-" as a sign.
                 ' Operands and closing brackets clear it.
                 allowAnyOp = unary
@@ -376,7 +376,7 @@ Namespace Manage
             ElseIf expr.StartsWith("+") Then
                 dblReturn = System.Math.Round(EvaluateExpression(expr.Substring(1), m_Primatives, objError), 2)
                 GoTo EARLYOUT
-            ElseIf length > 5 And expr.EndsWith(")") Then 'make sure there's a func name and arg
+            ElseIf length > 3 And expr.EndsWith(")") Then 'make sure there's a func name and arg
                 Dim index As Integer = expr.IndexOf("(")
                 If index > 0 Then
                     Dim leftstr As String = expr.Substring(0, index)
