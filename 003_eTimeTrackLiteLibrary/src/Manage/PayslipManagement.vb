@@ -40,7 +40,7 @@ Public Class PayslipManagement
         End If
         Try
             setupDB()
-            Dim cmd As OleDbCommand = New OleDbCommand("Update PayslipRecords Set EmployeeId=" & objPayslip.EmployeeId & ",IsFreezed=" & CInt(objPayslip.IsFreezed) & ",PaySlipDate=?, Basic=" & CDbl(objPayslip.Basic) & ", HRA=" & CDbl(objPayslip.HRA) & ", DA=" & CDbl(objPayslip.DA) & ", Conveyance=" & CDbl(objPayslip.Conveyance) & ", TDS=" & CDbl(objPayslip.TDS) & ", PF=" & CDbl(objPayslip.PF) & ", ESIC=" & CDbl(objPayslip.ESIC) & ",PT=" & CDbl(objPayslip.PT) & ", OTHours= ?, OTPerHour= " & CDbl(objPayslip.OTPerHour) & " , TotalOT= " & CDbl(objPayslip.TotalOT) & ", AbsentDays=" & CDbl(objPayslip.AbsentDays) & " , LWOPDays=" & CDbl(objPayslip.LWOPDays) & " , LOPPerDay=" & CDbl(objPayslip.LOPPerDay) & " , TotalLOP=" & CDbl(objPayslip.TotalLOP) & "  where PaySlipRecordId=  " & objPayslip.PaySlipRecordId)
+            Dim cmd As OleDbCommand = New OleDbCommand("Update PayslipRecords Set EmployeeId=" & objPayslip.EmployeeId & ",IsFreezed=" & CInt(objPayslip.IsFreezed) & ",PaySlipDate=?, Basic=" & CDbl(objPayslip.Basic) & ", HRA=" & CDbl(objPayslip.HRA) & ", DA=" & CDbl(objPayslip.DA) & ", Conveyance=" & CDbl(objPayslip.Conveyance) & ", TDS=" & CDbl(objPayslip.TDS) & ", PF=" & CDbl(objPayslip.PF) & ", ESIC=" & CDbl(objPayslip.ESIC) & ",PT=" & CDbl(objPayslip.PT) & ", OTHours= ?, OTPerHour= " & CDbl(objPayslip.OTPerHour) & " , TotalOT= " & CDbl(objPayslip.TotalOT) & ", AbsentDays=" & CDbl(objPayslip.AbsentDays) & " , LWOPDays=" & CDbl(objPayslip.LWOPDays) & " , LOPPerDay=" & CDbl(objPayslip.LOPPerDay) & " , TotalLOP=" & CDbl(objPayslip.TotalLOP) & " , PFEmployerContribution=" & CDbl(objPayslip.PFEmployerContribution) & " , ESICEmployerContribution=" & CDbl(objPayslip.ESICEmployerContribution) & "  where PaySlipRecordId=  " & objPayslip.PaySlipRecordId)
             cmd.Parameters.AddWithValue("@PaySlipDate", If(objPayslip.PaySlipDate, ""))
             cmd.Parameters.AddWithValue("@OTHours", If(objPayslip.OTHours, ""))
             MyExecuteNonQuery(cmd)
@@ -187,7 +187,7 @@ Public Class PayslipManagement
             Dim dr As OleDbDataReader = MyExecuteReader(objOLEDB)
 
             If dr.Read() Then
-                objDeductableDetails.SalaryStructureDeductionId = dr(0)
+                objDeductableDetails.PaySlipDeductionId = dr(0)
             End If
         Catch ex As Exception
             objError.Message = ex.Message
