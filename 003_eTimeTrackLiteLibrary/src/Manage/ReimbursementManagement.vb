@@ -18,7 +18,7 @@ Namespace Manage
             Try
                 setupDB()
                 Dim ObjCmd As New OleDbCommand("Insert into Reimbursements(EmployeeId,ReimbursementDate,ReimbursementReason,ReimbursementAmount,IsApproved,Remarks) values(" & _
-                                             objReimbursement.EmployeeId & ",'" & objReimbursement.ReimbursementDate & "',?," & _
+                                             objReimbursement.EmployeeId & ",'" & CDate(objReimbursement.ReimbursementDate).ToString("yyyy-MM-dd") & "',?," & _
                                              objReimbursement.ReimbursementAmount & "," & CInt(objReimbursement.IsApproved) & ",? )")
                 ObjCmd.Parameters.AddWithValue("@ReimbursementReason", If(objReimbursement.ReimbursementReason, ""))
                 ObjCmd.Parameters.AddWithValue("@Remarks", If(objReimbursement.Remarks, ""))
@@ -47,7 +47,7 @@ Namespace Manage
             End If
             Try
                 setupDB()
-                Dim ObjCmd As New OleDbCommand("Update Reimbursements set EmployeeId=" & objReimbursement.EmployeeId & ",ReimbursementDate='" & objReimbursement.ReimbursementDate & "',ReimbursementReason= " & _
+                Dim ObjCmd As New OleDbCommand("Update Reimbursements set EmployeeId=" & objReimbursement.EmployeeId & ",ReimbursementDate='" & CDate(objReimbursement.ReimbursementDate).ToString("yyyy-MM-dd") & "',ReimbursementReason= " & _
                                                "?,ReimbursementAmount=" & objReimbursement.ReimbursementAmount & ", IsApproved=" & CInt(objReimbursement.IsApproved) & ", Remarks=?" & _
                                                 " where ReimbursementId=" & objReimbursement.ReimbursementId)
                 ObjCmd.Parameters.AddWithValue("@ReimbursementReason", If(objReimbursement.ReimbursementReason, ""))
