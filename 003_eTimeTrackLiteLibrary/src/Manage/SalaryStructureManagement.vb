@@ -238,6 +238,7 @@ Namespace Manage
                 End If
             Else
                 objSalaryStructure.PF = 0
+                objSalaryStructure.PFEmployerContribution = 0
             End If
 
             If objSalaryStructure.ESICApplicable = True Then
@@ -254,6 +255,7 @@ Namespace Manage
                 End If
             Else
                 objSalaryStructure.ESIC = 0
+                objSalaryStructure.ESICEmployerContribution = 0
             End If
 
             If objSalaryStructure.OTApplicable = True Then
@@ -264,7 +266,8 @@ Namespace Manage
                 If ValidateNumeric(objSalaryStructure.OTPerHour) = False Then
                     Return "OTPerHour should be Numeric only."
                 End If
-
+            Else
+                objSalaryStructure.OTPerHour = 0
             End If
 
             If objSalaryStructure.LOPApplicable = True Then
@@ -276,7 +279,8 @@ Namespace Manage
                 If ValidateNumeric(objSalaryStructure.LOPPerHour) = False Then
                     Return "LOP should be Numeric only."
                 End If
-
+            Else
+                objSalaryStructure.LOPPerHour = 0
             End If
             If ValidateNumeric(objSalaryStructure.LTA) = False And objSalaryStructure.LTA <> "" Then
                 Return "LTA should be Numeric only."
