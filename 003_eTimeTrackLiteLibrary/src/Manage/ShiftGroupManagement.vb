@@ -104,7 +104,7 @@ Public Class ShiftGroupManagement
             Return "Please enter Shift Group Name with less than 250 characters."
         End If
 
-        If CommonFunctions.CheckSpecialCharacters(objShiftGroup.ShiftGroupSName) = True Then
+        If CommonFunctions.CheckSpecialCharacters(objShiftGroup.ShiftGroupFName) = True Then
             Return "Special characters are not allowed. [  ] ' ! @ % #"
         End If
 
