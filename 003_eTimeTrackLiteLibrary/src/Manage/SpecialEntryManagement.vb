@@ -220,9 +220,9 @@ Public Class SpecialEntryManagement
             setupDB()
             Dim cmd As New OleDbCommand
             If AccessI = False Then
-                cmd.CommandText = "select * from  ( " & vw_SpecialEntries & " )  a  where CompanyId In(" & ObjCompanyIdList & ") And CompanyIsVisible<>" & CInt(AccessI) & "and" & FilterExperession & " order by  FromDate Desc, Todate Desc,StringCode" & AscDesc & " ,NumericCode " & AscDesc
+                cmd.CommandText = "select * from  ( " & vw_SpecialEntries & " )  a  where CompanyId In(" & ObjCompanyIdList & ") And CompanyIsVisible<>" & CInt(AccessI) & " and " & FilterExperession & " order by  FromDate Desc, Todate Desc,StringCode" & AscDesc & " ,NumericCode " & AscDesc
             Else
-                cmd.CommandText = "select * from  ( " & vw_SpecialEntries & " )  a  where CompanyId In(" & ObjCompanyIdList & ") And" & FilterExperession & " order by FromDate Desc, Todate Desc, StringCode" & AscDesc & " ,NumericCode " & AscDesc
+                cmd.CommandText = "select * from  ( " & vw_SpecialEntries & " )  a  where CompanyId In(" & ObjCompanyIdList & ") And " & FilterExperession & " order by FromDate Desc, Todate Desc, StringCode" & AscDesc & " ,NumericCode " & AscDesc
             End If
             Dim objDs As New DataSet
             MyFill(cmd, objDs)
@@ -252,23 +252,26 @@ Public Class SpecialEntryManagement
                 cmdDelete = New OleDbCommand("Delete From SpecialEntries Where SpecialEntryId=" & CInt(ToDelete("SpecialEntryId")))
                 MyExecuteNonQuery(cmdDelete)
             End While
+            ToDelete.Close()
 
-            cmdToDelete = New OleDbCommand("Select SpecialEntryId From SpecialEntries " & "Where ToDate  >= #" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  <= #" & objSpecialEntry.ToDate.ToString("yyyy-MM-dd") & "# and EmployeeId=" & objSpecialEntry.EmployeeId & " and SpecialEntryId<>" & objSpecialEntry.SpecialEntryId & "")
+            cmdToDelete = New OleDbCommand("Select SpecialEntryId From SpecialEntries " & "Where ToDate  >= #" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <#" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  <= #" & objSpecialEntry.ToDate.ToString("yyyy-MM-dd") & "# and EmployeeId=" & objSpecialEntry.EmployeeId & " and SpecialEntryId<>" & objSpecialEntry.SpecialEntryId & "")
             ToDelete = MyExecuteReader(cmdToDelete)
             While ToDelete.Read
                 cmdUpdateToDate = New OleDbCommand("Update SpecialEntries set ToDate= '" & DateAdd(DateInterval.Day, -1, objSpecialEntry.FromDate).ToString("yyyy-MM-dd") & "' Where SpecialEntryId=" & CInt(ToDelete("SpecialEntryId")))
                 MyExecuteNonQuery(cmdUpdateToDate)
             End While
-            cmdToDelete = New OleDbCommand("Select SpecialEntryId From SpecialEntries " & "Where FromDate  >= #" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objSpecialEntry.ToDate.ToString("yyyy-MM-dd") & "#  and EmployeeId=" & objSpecialEntry.EmployeeId & " and SpecialEntryId<>" & objSpecialEntry.SpecialEntryId & "")
+            ToDelete.Close()
+            cmdToDelete = New OleDbCommand("Select SpecialEntryId From SpecialEntries " & "Where FromDate  >= #" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objSpecialEntry.ToDate.ToString("yyyy-MM-dd") & "# and ToDate  >#" & objSpecialEntry.ToDate.ToString("yyyy-MM-dd") & "#  and EmployeeId=" & objSpecialEntry.EmployeeId & " and SpecialEntryId<>" & objSpecialEntry.SpecialEntryId & "")
             ToDelete = MyExecuteReader(cmdToDelete)
             While ToDelete.Read
 
                 cmdUpdateFromDate = New OleDbCommand("Update SpecialEntries set FromDate= '" & DateAdd(DateInterval.Day, 1, objSpecialEntry.ToDate).ToString("yyyy-MM-dd") & "' Where SpecialEntryId=" & CInt(ToDelete("SpecialEntryId")))
                 MyExecuteNonQuery(cmdUpdateFromDate)
             End While
+            ToDelete.Close()
 
 
-            cmdToDelete = New OleDbCommand("Select SpecialEntryId,ToDate,SpecialType,BeginTime,EndTime,EndTime2,BeginTime2,IsApproved,ApprovedBy,SpecialEntryStatus,Duration From SpecialEntries" & " Where FromDate  <= #" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >=#" & objSpecialEntry.ToDate.ToString("yyyy-MM-dd") & "#  and EmployeeId=" & objSpecialEntry.EmployeeId & " and SpecialEntryId<>" & objSpecialEntry.SpecialEntryId & "")
+            cmdToDelete = New OleDbCommand("Select SpecialEntryId,ToDate,SpecialType,BeginTime,EndTime,EndTime2,BeginTime2,IsApproved,ApprovedBy,SpecialEntryStatus,Duration,Remarks From SpecialEntries" & " Where FromDate  < #" & objSpecialEntry.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >#" & objSpecialEntry.ToDate.ToString("yyyy-MM-dd") & "#  and EmployeeId=" & objSpecialEntry.EmployeeId & " and SpecialEntryId<>" & objSpecialEntry.SpecialEntryId & "")
             ToDelete = MyExecuteReader(cmdToDelete)
             While ToDelete.Read
 
@@ -287,13 +290,14 @@ Public Class SpecialEntryManagement
                 AddTextParameter(cmdFindGreat3, ToDelete("EndTime2"))
                 AddTextParameter(cmdFindGreat3, CInt(ToDelete("IsApproved")))
                 AddTextParameter(cmdFindGreat3, ToDelete("ApprovedBy"))
-                AddTextParameter(cmdFindGreat3, objSpecialEntry.Remarks)
+                AddTextParameter(cmdFindGreat3, ToDelete("Remarks"))
                 MyExecuteNonQuery(cmdFindGreat3)
 
 
                 cmdUpdateToDate = New OleDbCommand("Update SpecialEntries set ToDate= '" & DateAdd(DateInterval.Day, -1, objSpecialEntry.FromDate).ToString("yyyy-MM-dd") & "' Where SpecialEntryId=" & CInt(ToDelete("SpecialEntryId")))
                 MyExecuteNonQuery(cmdUpdateToDate)
             End While
+            ToDelete.Close()
 
 
 
