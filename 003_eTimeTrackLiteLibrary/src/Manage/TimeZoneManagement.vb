@@ -171,7 +171,7 @@ Public Class TimeZoneManagement
             ' The record's own TimeZoneId is excluded so an update can keep its current name. Only
             ' active rows count as duplicates.
             Dim objCommand As OleDbCommand = New OleDbCommand("Select TimeZoneId From TimeZones where TimeZoneName=? and TimeZoneId <>" & objTimeZone.TimeZoneId & " and  RecordStatus = 1")
-            objCommand.Parameters.AddWithValue("?", If(objTimeZone.TimeZoneName, ""))
+            objCommand.Parameters.AddWithValue("?", Trim(objTimeZone.TimeZoneName))
             Dim objReader As OleDbDataReader
             objReader = MyExecuteReader(objCommand)
 
@@ -227,7 +227,9 @@ Public Class TimeZoneManagement
                 objarrTimeZone.Add(objobjRecd)
                 objobjRecd = Nothing
             Loop
+            objReader.Close()
         Catch e As Exception
+            objError.Message = e.Message
         End Try
     End Sub
     ''' <summary>
@@ -248,7 +250,9 @@ Public Class TimeZoneManagement
                 objarrTimeZone.Add(objobjRecd)
                 objobjRecd = Nothing
             Loop
+            objReader.Close()
         Catch e As Exception
+            objError.Message = e.Message
         End Try
     End Sub
 
