@@ -27,7 +27,8 @@ Public Class UserManagement
             MyExecuteNonQuery(Command_SMS_Insert)
 
             ''Fetching user id for inserting in to user company table
-            Command_SMS_Test = New OleDbCommand("Select max(UserId) From torrania_Users")
+            Command_SMS_Test = New OleDbCommand("Select max(UserId) From torrania_Users Where LoginName= ? and RecordStatus = 1")
+            Command_SMS_Test.Parameters.AddWithValue("?", Trim(objUser.Login))
             DR_SMS_Test = MyExecuteReader(Command_SMS_Test)
             If DR_SMS_Test.Read() Then
                 objUser.UserId = DR_SMS_Test.Item(0)
