@@ -31,7 +31,8 @@ Namespace Manage
                     Call MyExecuteNonQuery(oleDbCommandAdd)
 
                     'Get Id and return
-                    oleDbCommandGetId = New OleDbCommand("Select max(VehicleLogId) From VehicleLogs")
+                    oleDbCommandGetId = New OleDbCommand("Select max(VehicleLogId) From VehicleLogs where VehicleId=?")
+                    oleDbCommandGetId.Parameters.AddWithValue("@VehicleId", objVehicleLogs.VehicleId)
                     oleDRGetId = MyExecuteReader(oleDbCommandGetId)
 
                     If oleDRGetId.Read Then
