@@ -42,7 +42,8 @@ Public Class VehicleManagement
             objcommand.Parameters.AddWithValue("@VehicleType", Trim(objVehicle.VehicleType))
             MyExecuteNonQuery(objcommand)
 
-            Dim objCommand1 As OleDbCommand = New OleDbCommand("Select max(VehicleId) From Vehicles")
+            Dim objCommand1 As OleDbCommand = New OleDbCommand("Select max(VehicleId) From Vehicles Where VehicleNumber=? and RecordStatus=1")
+            objCommand1.Parameters.AddWithValue("@VehicleNumber", Trim(objVehicle.VehicleNumber))
             Dim objdatareader As OleDbDataReader = MyExecuteReader(objCommand1)
             If objdatareader.Read Then
                 objVehicle.VehicleId = objdatareader(0)
@@ -188,7 +189,7 @@ Public Class VehicleManagement
         Try
             setupDB()
             Dim objCommand As OleDbCommand = New OleDbCommand
-            objCommand.CommandText = "select * from  Vehicles where  " & FilterExperession & " order by VehicleNumber asc"
+            objCommand.CommandText = "select * from  Vehicles where  " & FilterExperession & " order by VehicleNumber" & AscDesc
             Dim ds As DataSet = New DataSet
             MyFill(objCommand, ds)
             objdataview = ds.Tables(0).DefaultView
