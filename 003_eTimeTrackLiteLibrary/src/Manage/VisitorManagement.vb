@@ -20,7 +20,8 @@ Public Class VisitorManagement : Inherits DatabaseConnection
             setupDB()
             objCmd = New OleDbCommand("Insert into VisitorLogs(VisitorId,EmployeeId,Purpose,VisitorIntime,VisitorOutTime,GateNo,IsAlone,VehicleType,VechileRegNo,VisitorLogRemarks,VisitorStatus,IdCard,NoofPeople,BadgeValidity,MaterialCarried) values(" & objVisitorLogs.VisitorId & "," & objVisitorLogs.EmployeeId & ",'" & SqlText(Trim(objVisitorLogs.Purpose)) & "','" & objVisitorLogs.VisitorIntime.ToString("yyyy-MM-dd HH:mm:ss") & "','" & objVisitorLogs.VisitorOutTime.ToString("yyyy-MM-dd HH:mm:ss") & "','" & SqlText(Trim(objVisitorLogs.GateNo)) & "'," & CInt(objVisitorLogs.IsAlone) & ",'" & SqlText(objVisitorLogs.VehicleType) & "','" & SqlText(objVisitorLogs.VechileRegNo) & "','" & SqlText(objVisitorLogs.VisitorLogRemarks) & "','" & SqlText(objVisitorLogs.VisitorStatus) & "','" & SqlText(objVisitorLogs.IdCard) & "','" & SqlText(objVisitorLogs.NoofPeople) & "','" & SqlText(objVisitorLogs.BadgeValidity) & "','" & SqlText(objVisitorLogs.MaterialCarried) & "')")
             MyExecuteNonQuery(objCmd)
-            objCmd2 = New OleDbCommand("Select max(VisitorLogId) From VisitorLogs")
+            objCmd2 = New OleDbCommand("Select max(VisitorLogId) From VisitorLogs where VisitorId=?")
+            objCmd2.Parameters.AddWithValue("@VisitorId", objVisitorLogs.VisitorId)
             dr = MyExecuteReader(objCmd2)
             If dr.Read Then objVisitorLogs.VisitorLogId = dr(0)
 
@@ -248,11 +249,11 @@ Public Class VisitorManagement : Inherits DatabaseConnection
             ArrVisitorFP = New ArrayList
             Do While dr.Read
                 objVisitorFP = New Data.Master.Visitors()
-                If Not IsDBNull(dr("FPTemplate1")) Or dr("FPTemplate1") <> "" Then
+                If Not IsDBNull(dr("FPTemplate1")) AndAlso dr("FPTemplate1") <> "" Then
                     objVisitorFP.FpTemplate1 = dr("FPTemplate1")
                     objVisitorFP.VisitorId = CStr(dr("VisitorId"))
                 End If
-                If Not IsDBNull(dr("FPTemplate2")) Or dr("FPTemplate2") <> "" Then
+                If Not IsDBNull(dr("FPTemplate2")) AndAlso dr("FPTemplate2") <> "" Then
                     objVisitorFP.FpTemplate2 = dr("FPTemplate2")
                     objVisitorFP.VisitorId = CStr(dr("VisitorId"))
                 End If
@@ -275,7 +276,8 @@ Public Class VisitorManagement : Inherits DatabaseConnection
             setupDB()
             objCmd = New OleDbCommand("Insert into Visitors(VisitorName,VisitorCompany,VisitorLocation,VisitorAddress,VisitorPhoneNo,VisitorMobileNo,VisitorEmail,VisitorType,VisitorRemarks,IsRegularVisitor,IsVIPVisitor,VisitorDesignation,RecordStatus) values('" & SqlText(Trim(objVisitors.VisitorName)) & "','" & SqlText(Trim(objVisitors.VisitorCompany)) & "','" & SqlText(Trim(objVisitors.VisitorLocation)) & "','" & SqlText(Trim(objVisitors.VisitorAddress)) & "','" & SqlText(Trim(objVisitors.VisitorPhoneNo)) & "','" & SqlText(Trim(objVisitors.VisitorMobileNo)) & "','" & SqlText(Trim(objVisitors.VisitorEmail)) & "','" & SqlText(Trim(objVisitors.VisitorType)) & "','" & SqlText(Trim(objVisitors.VisitorRemarks)) & "'," & CInt(objVisitors.IsRegularVisitor) & "," & CInt(objVisitors.IsVIPVisitor) & ",'" & SqlText(Trim(objVisitors.VisitorDesignation)) & "',1)")
             MyExecuteNonQuery(objCmd)
-            objCmd2 = New OleDbCommand("Select max(VisitorId) From Visitors")
+            objCmd2 = New OleDbCommand("Select max(VisitorId) From Visitors where VisitorName=?")
+            objCmd2.Parameters.AddWithValue("@VisitorName", Trim(objVisitors.VisitorName))
             dr = MyExecuteReader(objCmd2)
             If dr.Read Then objVisitors.VisitorId = dr(0)
 
