@@ -59,7 +59,7 @@ Public Class DateFormat
         drpMonth.Items.Add("Nov")
         drpMonth.Items.Add("Dec")
 
-        drpMonth.SelectedText = Format(Now, "MMM")
+        drpMonth.SelectedItem = GetMonthName(Now.Month)
     End Sub
 
     Public Function GetMonthIndex(ByVal Month As String) As Integer
