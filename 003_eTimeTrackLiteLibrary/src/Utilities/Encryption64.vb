@@ -5,7 +5,6 @@ Imports System.Security.Cryptography
 Namespace Utilities
 
     Public Class Encryption64
-        Private Shared key() As Byte = {}
         Private Shared IV() As Byte = {&H12, &H34, &H56, &H78, &H90, &HAB, &HCD, &HEF}
 
         Public Shared Function Decrypt(ByVal stringToDecrypt As String, ByVal sEncryptionKey As String) As String
@@ -13,7 +12,7 @@ Namespace Utilities
             Dim inputByteArray(stringToDecrypt.Length) As Byte
 
             Try
-                key = System.Text.Encoding.UTF8.GetBytes(Left(sEncryptionKey, 8))
+                Dim key() As Byte = System.Text.Encoding.UTF8.GetBytes(Left(sEncryptionKey, 8))
                 Dim des As New DESCryptoServiceProvider()
                 inputByteArray = Convert.FromBase64String(stringToDecrypt)
                 Dim ms As New System.IO.MemoryStream()
@@ -31,7 +30,7 @@ Namespace Utilities
 
         Public Shared Function Encrypt(ByVal stringToEncrypt As String, ByVal SEncryptionKey As String) As String
             Try
-                key = System.Text.Encoding.UTF8.GetBytes(Left(SEncryptionKey, 8))
+                Dim key() As Byte = System.Text.Encoding.UTF8.GetBytes(Left(SEncryptionKey, 8))
 
                 Dim des As New DESCryptoServiceProvider()
                 Dim inputByteArray() As Byte = Encoding.UTF8.GetBytes(stringToEncrypt)
@@ -43,7 +42,7 @@ Namespace Utilities
                 Return Convert.ToBase64String(ms.ToArray())
 
             Catch e As Exception
-                Return e.Message
+                Throw
             End Try
 
         End Function
