@@ -32,6 +32,13 @@ Public Class ExportImport
         varStrmOut.Close()
     End Sub
 
+    Private Shared Function QuoteField(ByVal value As String) As String
+        If value.Contains(",") OrElse value.Contains("""") OrElse value.Contains(vbCr) OrElse value.Contains(vbLf) Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
+
     Public Shared Function FormatEmployeeRecord(ByRef myDataTable As DataTable, ByVal rowIndex As Integer, ByVal DateFormat As String) As String
         Dim varDefault As String
         Dim varFormatedDescription As String
@@ -86,8 +93,10 @@ Public Class ExportImport
                 varFormatedString = varFormatedString & varDefault + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "DOC".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                Dim varDate As Date = CDate(varDefault)
-                varDefault = varDate.ToString(DateFormat)
+                If varDefault <> "" Then
+                    Dim varDate As Date = CDate(varDefault)
+                    varDefault = varDate.ToString(DateFormat)
+                End If
                 varFormatedString = varFormatedString & varDefault + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "EmployeeRFIDNumber".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
@@ -113,10 +122,10 @@ Public Class ExportImport
                 varFormatedString = varFormatedString & varDefault + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "FatherName".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                varFormatedString = varFormatedString & varDefault + ","
+                varFormatedString = varFormatedString & QuoteField(varDefault) + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "MotherName".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                varFormatedString = varFormatedString & varDefault + ","
+                varFormatedString = varFormatedString & QuoteField(varDefault) + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "ContactNo".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
                 varFormatedString = varFormatedString & varDefault + ","
@@ -124,8 +133,12 @@ Public Class ExportImport
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
                 varFormatedString = varFormatedString & varDefault + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "DOB".ToLower Then
-                Dim varDate As Date = CDate(myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc))
-                varDefault = varDate.ToString("yyyy-MM-dd")
+                If IsDBNull(myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc)) Then
+                    varDefault = ""
+                Else
+                    Dim varDate As Date = CDate(myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc))
+                    varDefault = varDate.ToString("yyyy-MM-dd")
+                End If
                 varFormatedString = varFormatedString & varDefault + ","
 
 
@@ -135,16 +148,16 @@ Public Class ExportImport
 
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "Nomenee1".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                varFormatedString = varFormatedString & varDefault + ","
+                varFormatedString = varFormatedString & QuoteField(varDefault) + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "Nomenee2".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                varFormatedString = varFormatedString & varDefault + ","
+                varFormatedString = varFormatedString & QuoteField(varDefault) + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "ResidentialAddress".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                varFormatedString = varFormatedString & varDefault + ","
+                varFormatedString = varFormatedString & QuoteField(varDefault) + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "PermanentAddress".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                varFormatedString = varFormatedString & varDefault + ","
+                varFormatedString = varFormatedString & QuoteField(varDefault) + ","
 
 
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "BloodGroup".ToLower Then
@@ -152,7 +165,7 @@ Public Class ExportImport
                 varFormatedString = varFormatedString & varDefault + ","
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "Remarks".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
-                varFormatedString = varFormatedString & varDefault + ","
+                varFormatedString = varFormatedString & QuoteField(varDefault) + ","
 
             ElseIf myDataTable.Columns(varInc).ColumnName.ToString.ToLower = "LoginName".ToLower Then
                 varDefault = myDataTable.Rows(rowIndex).ItemArray.GetValue(varInc).ToString
@@ -176,7 +189,7 @@ Public Class ExportImport
         Dim connectionstring As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _
         Path.GetDirectoryName(FilePath) & ";Extended Properties=""text;HDR=YES;FMT=Delimited(;)"""
 
-        varLines = File.ReadAllLines(Path.GetFileName(FilePath))
+        varLines = File.ReadAllLines(FilePath)
         Dim varValues() As String
         For Each textLine As String In varLines
             varValues = textLine.Split(",")
