@@ -24,6 +24,7 @@ Public Class LoginTests
     ''' <summary>Each refusal shows its message and leaves the visitor without a session (Main.aspx sends them back).</summary>
     <Theory>
     <InlineData("", "admin", Nothing, "Please Enter Login Name")>
+    <InlineData("admin", "", Nothing, "Please Enter Password")>
     <InlineData("admin", "wrong", Nothing, "Invalid UserName or Password")>
     <InlineData("admin", "admin", "WRONG", "Invalid Code")>
     Public Sub Login_Refused_ShowsMessageAndGivesNoSession(user As String, password As String, code As String, message As String)

@@ -54,6 +54,7 @@ Partial Public Class _Default
         End If
         If Txt_Password.Text = "" Then
             lbl_InValidError.Text = "Error:-Please Enter Password."
+            Exit Sub
         End If
 
         objUser.Login = txt_LoginName.Text
