@@ -74,6 +74,10 @@ Public Class Manage_UploadUsersToDevice
         ShowBioDetails = Chk_ListEmpWithBioDetails.Checked
 
         GetEmployeeBioDetailsWithFilterExperession(dvEmp, CType(Session("LoginUser"), User).CompanyIdList, CType(Session("LoginUser"), User).AccessInvisible, FilterExpression, errObj, ShowBioDetails, " asc")
+        If errObj.Message <> "" Then
+            ShowMessage(errObj.Message)
+            Exit Sub
+        End If
 
         dvEmp.Table.Columns("employeeid").ColumnName = "EmployeeId"
         Dg_Employees.DataSource = dvEmp
@@ -185,6 +189,10 @@ Public Class Manage_UploadUsersToDevice
 
         If chk_FingerPrints.Checked = True Then
             GetEmployeeBioWithFilterExperession(dvEmployeeBio, FilterExpression, Error_Renamed)
+            If Error_Renamed.Message <> "" Then
+                ShowMessage(Error_Renamed.Message)
+                Exit Sub
+            End If
         End If
 
         Dim EmpCodeinDevice As String
