@@ -65,6 +65,12 @@ Partial Public Class DatabaseSettings
             lbl_PostgreSQLError.Visible = True
             lbl_PostgreSQLError.Text = ErrorObject.Message
             Return
+        ElseIf ErrorObject.Message <> "" Then
+            DatabaseSettingsDialog.Visible = True
+            DatabaseSettingsDialog.VisibleOnLoad = True
+            Lbl_Error.Visible = True
+            Lbl_Error.Text = ErrorObject.Message
+            Return
         End If
 
         If DbType = "Oracle" Then
