@@ -169,6 +169,8 @@ Partial Class Manage_EmployeeDeviceLogs
         ManualEntryManagement.GetEmployeeLogDetailsWithFilterExperession(dv, CType(Session("LoginUser"), User).CompanyIdList, FilterExpression, err)
 
         If err.Message <> "" Then
+            Lbl_InvalidError.ForeColor = Drawing.Color.Red
+            Lbl_InvalidError.Text = err.Message
             Exit Sub
         End If
 
@@ -289,7 +291,7 @@ Partial Class Manage_EmployeeDeviceLogs
 
         Dim FilterExpression As String = ""
 
-        If CDbl(drp_FilterDevice.SelectedValue) <> 0 Then
+        If drp_FilterDevice.SelectedValue <> "" AndAlso CDbl(drp_FilterDevice.SelectedValue) <> 0 Then
             FilterExpression += " DeviceId = " + drp_FilterDevice.SelectedValue + " and "
         End If
 
