@@ -35,7 +35,7 @@ if [ -x /etc/init.d/mariadb ]; then
 fi
 
 # The site
-[ -f "$SITE/bin/App.dll" ] || dotnet build -nologo -v q 004_part/src/App.vbproj
+[ -f "$SITE/bin/App.dll" ] || dotnet build -nologo -v q App/App.vbproj
 # Settings.txt in the format DatabaseConnection.SavePostgreSQLDBSettings writes: provider, server,
 # user, port, database, and the password encrypted as Encryption64.Encrypt does (DES-CBC, base64).
 if [ ! -f "$SITE/Settings.txt" ]; then

@@ -2,7 +2,7 @@
 # Builds the site and the tests, starts the program (start.sh) and runs every test under Mono.
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build -nologo -v q 004_part/src/App.vbproj
+dotnet build -nologo -v q App/App.vbproj
 dotnet build -nologo -v q tests/Tests.vbproj
 ./start.sh
 RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net4*/ | head -1)
