@@ -9,9 +9,9 @@ Public Class UserManagement
 
     Public Shared Sub AddUser(ByRef objUser As eTimeTrackLiteLibrary.Data.Admin.User, ByRef objError As eTimeTrackLiteLibrary.Data.Common.ErrorObj)
 
-        Dim DR_SMS_Test As OleDbDataReader
-        Dim Command_SMS_Test As OleDbCommand
-        Dim Command_SMS_Insert As OleDbCommand
+        Dim DR_User_Id As OleDbDataReader
+        Dim Command_User_Id As OleDbCommand
+        Dim Command_User_Insert As OleDbCommand
         Dim Command_User_Company, Command_User_Permission As OleDbCommand
         objError.Message = ValidateUser(objUser)
         If Not objError.Message = "" Then Exit Sub
@@ -19,19 +19,19 @@ Public Class UserManagement
         Try
             '' Open Connection
             setupDB()
-            Command_SMS_Insert = New OleDbCommand("Insert into torrania_Users(LoginName,LoginPassword,RoleName,IsAdmin,AccessI)" & " values(?,?,?,'" & CInt(objUser.IsAdmin) & "','" & CInt(objUser.AccessInvisible) & "')")
-            Command_SMS_Insert.Parameters.AddWithValue("?", Trim(objUser.Login))
-            Command_SMS_Insert.Parameters.AddWithValue("?", objUser.Password)
-            Command_SMS_Insert.Parameters.AddWithValue("?", Trim(objUser.RoleName))
+            Command_User_Insert = New OleDbCommand("Insert into torrania_Users(LoginName,LoginPassword,RoleName,IsAdmin,AccessI)" & " values(?,?,?,'" & CInt(objUser.IsAdmin) & "','" & CInt(objUser.AccessInvisible) & "')")
+            Command_User_Insert.Parameters.AddWithValue("?", Trim(objUser.Login))
+            Command_User_Insert.Parameters.AddWithValue("?", objUser.Password)
+            Command_User_Insert.Parameters.AddWithValue("?", Trim(objUser.RoleName))
 
-            MyExecuteNonQuery(Command_SMS_Insert)
+            MyExecuteNonQuery(Command_User_Insert)
 
             ''Fetching user id for inserting in to user company table
-            Command_SMS_Test = New OleDbCommand("Select max(UserId) From torrania_Users Where LoginName= ? and RecordStatus = 1")
-            Command_SMS_Test.Parameters.AddWithValue("?", Trim(objUser.Login))
-            DR_SMS_Test = MyExecuteReader(Command_SMS_Test)
-            If DR_SMS_Test.Read() Then
-                objUser.UserId = DR_SMS_Test.Item(0)
+            Command_User_Id = New OleDbCommand("Select max(UserId) From torrania_Users Where LoginName= ? and RecordStatus = 1")
+            Command_User_Id.Parameters.AddWithValue("?", Trim(objUser.Login))
+            DR_User_Id = MyExecuteReader(Command_User_Id)
+            If DR_User_Id.Read() Then
+                objUser.UserId = DR_User_Id.Item(0)
             End If
             'inserting into user company table
             For i = 0 To objUser.CompanyList.Count - 1
@@ -51,7 +51,7 @@ Public Class UserManagement
     End Sub
 #Region "Update User"
     Public Shared Sub UpdateUser(ByRef objUser As eTimeTrackLiteLibrary.Data.Admin.User, ByVal objLoginUser As eTimeTrackLiteLibrary.Data.Admin.User, ByRef objError As eTimeTrackLiteLibrary.Data.Common.ErrorObj)
-        Dim Command_SMS_Insert As OleDbCommand
+        Dim Command_User_Update As OleDbCommand
         Dim Command_User_Company, Command_User_Permission, DeleteCommand, DeleteUserCompanyCommand As OleDbCommand
         objError.Message = ValidateUser(objUser)
         If Not objError.Message = "" Then Exit Sub
@@ -63,12 +63,12 @@ Public Class UserManagement
             setupDB()
 
 
-            Command_SMS_Insert = New OleDbCommand("Update torrania_Users set " & " LoginName=?" & ",LoginPassword=?" & ",RoleName=?" & ",IsAdmin='" & CInt(objUser.IsAdmin) & "'" & _
+            Command_User_Update = New OleDbCommand("Update torrania_Users set " & " LoginName=?" & ",LoginPassword=?" & ",RoleName=?" & ",IsAdmin='" & CInt(objUser.IsAdmin) & "'" & _
                      ",AccessI='" & CInt(objUser.AccessInvisible) & "'" & " where UserId= " & " " & objUser.UserId & "")
-            Command_SMS_Insert.Parameters.AddWithValue("?", Trim(objUser.Login))
-            Command_SMS_Insert.Parameters.AddWithValue("?", objUser.Password)
-            Command_SMS_Insert.Parameters.AddWithValue("?", Trim(objUser.RoleName))
-            MyExecuteNonQuery(Command_SMS_Insert)
+            Command_User_Update.Parameters.AddWithValue("?", Trim(objUser.Login))
+            Command_User_Update.Parameters.AddWithValue("?", objUser.Password)
+            Command_User_Update.Parameters.AddWithValue("?", Trim(objUser.RoleName))
+            MyExecuteNonQuery(Command_User_Update)
 
             ' Delete permission for current user
             DeleteCommand = New OleDbCommand("Delete From torrania_UserPermissions where UserId= " & " " & objUser.UserId & " and PermissionId In(" & objLoginUser.PermissionIdList & ")")
