@@ -485,7 +485,6 @@ Partial Public Class cdata
         Dim objError As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
         Dim objDevice As New eTimeTrackLiteLibrary.Data.Master.Device()
         Dim TransactionStamp As String
-        Dim Realtime As String
         Dim OpStamp As String
         Dim TimeZone As String = "330" '//in minute, 330 = 5hr 30min
 
@@ -582,7 +581,6 @@ Partial Public Class cdata
         Dim FaceString As String = ""
         Dim PhotoString As String = ""
 
-        Dim iFPLength As Integer
         Dim EmployeeDeviceCode As String = ""
         Privilege = "9"
 
@@ -667,7 +665,6 @@ Partial Public Class cdata
         Dim Finger As String = ""
         Dim fingercount As Integer = 0
         Dim TMP As String = ""
-        Dim iFPLength As Integer
         Dim EmployeeDeviceCode As String = ""
         Privilege = "9"
 

@@ -17,7 +17,6 @@ Public Class getrequest
             If err.Message <> "" Then
                 Response.Redirect("aaaaaaaaaaa.aspx")
             End If
-            Dim cmd As New Data.Master.DeviceCommand
             Manage.DeviceManagement.GetDeviceCommandsBySerialNumber(SN, ArrList, err)
             Dim i As Integer = 0
             For Each _Cmd As Data.Master.DeviceCommand In ArrList
@@ -27,9 +26,6 @@ Public Class getrequest
                     i += 1
                 End If
             Next
-            Dim Command As String = ""
-
-            Command = "C:51855552:RELOAD OPTIONS" & (vbLf)
             Response.Write("ok" & vbLf)
             Response.Flush()
             Response.End()

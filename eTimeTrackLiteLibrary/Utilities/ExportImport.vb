@@ -41,7 +41,6 @@ Public Class ExportImport
 
     Public Shared Function FormatEmployeeRecord(ByRef myDataTable As DataTable, ByVal rowIndex As Integer, ByVal DateFormat As String) As String
         Dim varDefault As String
-        Dim varFormatedDescription As String
         Dim varFormatedString As String
         Dim varInc As Integer
 
@@ -108,7 +107,6 @@ Public Class ExportImport
     End Function
     Public Shared Function FormatEmployeeRecordOther(ByRef myDataTable As DataTable, ByVal rowIndex As Integer, ByVal DateFormat As String) As String
         Dim varDefault As String
-        Dim varFormatedDescription As String
         Dim varFormatedString As String
         Dim varInc As Integer
 
@@ -197,7 +195,6 @@ Public Class ExportImport
     End Sub
     Public Shared Function FormatEmployeeSalaryStructureRecord(ByRef myDataTable As DataTable, ByVal rowIndex As Integer, ByVal DateFormat As String) As String
         Dim varDefault As String
-        Dim varFormatedDescription As String
         Dim varFormatedString As String
         Dim varInc As Integer
 
