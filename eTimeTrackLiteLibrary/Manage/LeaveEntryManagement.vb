@@ -13,6 +13,21 @@ Public Class LeaveEntryManagement
         objOleDbCommand.Parameters.AddWithValue("?", Text)
     End Sub
 
+    ''' <summary>
+    ''' The days a leave of Days calendar days counts for: a half, a quarter or three quarters of them
+    ''' for a HalfDay, QuarterDay or 3/4Day leave, all of them for any other status.
+    ''' </summary>
+    Private Shared Function LeaveDays(ByVal Days As Double, ByVal LeaveStatus As Object) As Double
+        If LeaveStatus = "HalfDay" Then
+            Return Days / 2
+        ElseIf LeaveStatus = "QuarterDay" Then
+            Return Days / 4
+        ElseIf LeaveStatus = "3/4Day" Then
+            Return Days * 0.75
+        End If
+        Return Days
+    End Function
+
     Public Shared Sub AddLeaveEntry(ByVal objLeaveEntry As LeaveEntry, ByRef NegativeBalanceEmployeeList As ArrayList, ByRef objError As ErrorObj)
         Try
 
@@ -80,30 +95,14 @@ Public Class LeaveEntryManagement
                     For Counter = 0 To objLeaveSummary.Count - 1
 
                         If objLeaveType.LeaveTypeId = objLeaveSummary(Counter).Item("LeaveTypeId") Then
-                            Leave = DateDiff(DateInterval.Day, CDate(objLeaveSummary(Counter).Item("FromDate")), CDate(objLeaveSummary(Counter).Item("ToDate"))) + 1
-
-                            If objLeaveSummary(Counter).Item("LeaveStatus") = "HalfDay" Then
-                                Leave = Leave / 2
-                            ElseIf objLeaveSummary(Counter).Item("LeaveStatus") = "QuarterDay" Then
-                                Leave = Leave / 4
-                            ElseIf objLeaveSummary(Counter).Item("LeaveStatus") = "3/4Day" Then
-                                Leave = Leave * 0.75
-                            End If
+                            Leave = LeaveDays(DateDiff(DateInterval.Day, CDate(objLeaveSummary(Counter).Item("FromDate")), CDate(objLeaveSummary(Counter).Item("ToDate"))) + 1, objLeaveSummary(Counter).Item("LeaveStatus"))
 
                             LeaveTaken = Leave + LeaveTaken
 
                         End If
                     Next
 
-                    Leave = System.Math.Abs(DateDiff(DateInterval.Day, objLeaveEntry.FromDate, objLeaveEntry.ToDate)) + 1
-
-                    If objLeaveEntry.LeaveStatus = "HalfDay" Then
-                        Leave = Leave / 2
-                    ElseIf objLeaveEntry.LeaveStatus = "QuarterDay" Then
-                        Leave = Leave / 4
-                    ElseIf objLeaveEntry.LeaveStatus = "3/4Day" Then
-                        Leave = Leave * 0.75
-                    End If
+                    Leave = LeaveDays(System.Math.Abs(DateDiff(DateInterval.Day, objLeaveEntry.FromDate, objLeaveEntry.ToDate)) + 1, objLeaveEntry.LeaveStatus)
 
                     If LeaveTaken + Leave <= LeaveLimit Then
                         objError.Message = CheckLeaveEntry(objLeaveEntry)
