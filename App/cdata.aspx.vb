@@ -491,14 +491,14 @@ Partial Public Class cdata
         TransactionStamp = "0"
         OpStamp = "0"
 
-        Call eTimeTrackLiteLibrary.Manage.DeviceManagement.GetDeviceTransactionStampAndOpStampAndTimeZoneBySerialNumber(SerialNumber, TransactionStamp, OpStamp, TimeZone, objError)
+        Call eTimeTrackLiteLibrary.Manage.DeviceManagement.GetDeviceTransactionStampAndOpStampAndTimeZoneBySerialNumber(SerialNumber, TransactionStamp, TimeZone, OpStamp, objError)
 
         If ErrorOccured(objError, "") = True Then
             Response.Redirect("aaaaaaa.aspx")
         End If
 
         Response.Write("Stamp=" & TransactionStamp & Chr(13))
-        Response.Write("OpStamp=0" & Chr(13))
+        Response.Write("OpStamp=" & OpStamp & Chr(13))
         Response.Write("ErrorDelay=60" & Chr(13))
         Response.Write("Delay=30" & Chr(13))
         Response.Write("TransTimes=07:00;09:00;11:00;13:00;15:00;17:00;18:00;19:00;20:00;21:00;" & Chr(13))
@@ -506,7 +506,7 @@ Partial Public Class cdata
         Response.Write("TransFlag=111111100000" & Chr(13))
         Response.Write("Realtime=1" & Chr(13))
         Response.Write("TimeOut=30" & Chr(13))
-        Response.Write("TimeZone=330" & Chr(13))
+        Response.Write("TimeZone=" & TimeZone & Chr(13))
         Response.Flush()
         Response.End()
 

@@ -219,4 +219,12 @@ Public Class DeviceLogsTests
         Dim b = OpenPage(AddUser("ViewLogRecords"), "pw")
         Assert.Empty(GridRows(b, code))
     End Sub
+
+    <Fact>
+    Public Sub LogRecordsView_ListsALogWithItsDevice()
+        Dim deviceId As Integer, ids As List(Of Integer) = Nothing
+        AddLogs(deviceId, ids, 1, "2024-03-04 08:00")
+        eTimeTrackLiteLibrary.DatabaseConnection.setupviews()
+        Assert.Equal(deviceId, Site.Scalar("select DeviceId from (" & eTimeTrackLiteLibrary.DatabaseConnection.vw_LogRecords & ") a where DeviceLogId=@p1", ids(0)))
+    End Sub
 End Class

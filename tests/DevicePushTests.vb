@@ -30,14 +30,14 @@ Public Class DevicePushTests
     ' ---- The jobs ----
 
     <Fact>
-    Public Sub Options_AnswerTheDeviceStamp_AndUpdateLastPing()
+    Public Sub Options_AnswerTheDeviceStamps_AndTimeZone_AndUpdateLastPing()
         Dim serial As String = DevicePollTests.AddDevice()
-        Site.Execute("update torrania_Devices set TransactionStamp='4711' where SerialNumber=@p1", serial)
+        Site.Execute("update torrania_Devices set TransactionStamp='4711', OpStamp='4712', TimeZone='60' where SerialNumber=@p1", serial)
 
         Dim answer As String = New Browser().Get("/iclock/cdata?SN=" & serial & "&options=all")
 
-        Assert.StartsWith("Stamp=4711" & vbCr & "OpStamp=0" & vbCr & "ErrorDelay=60" & vbCr, answer)
-        Assert.EndsWith("Realtime=1" & vbCr & "TimeOut=30" & vbCr & "TimeZone=330" & vbCr, answer)
+        Assert.StartsWith("Stamp=4711" & vbCr & "OpStamp=4712" & vbCr & "ErrorDelay=60" & vbCr, answer)
+        Assert.EndsWith("Realtime=1" & vbCr & "TimeOut=30" & vbCr & "TimeZone=60" & vbCr, answer)
         Dim lastPing As Date = Site.Scalar("select LastPing from torrania_Devices where SerialNumber=@p1", serial)
         Assert.True(Math.Abs((Now - lastPing).TotalMinutes) < 2, "LastPing " & lastPing)
     End Sub

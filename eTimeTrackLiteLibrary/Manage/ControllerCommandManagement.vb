@@ -218,7 +218,7 @@ Public Class ControllerCommandManagement
                 _firstIndex = 0
                 Do While (_firstIndex < objControllerCommand.ControllerCommandContent.Split(";").Length - 1)
                     _cmd = New OleDbCommand("Insert into ControllerCommands(CommandContent,ControllerId,CreatedDate,ExecutionDate,Status) values('" & _
-                        Replace(objControllerCommand.ControllerCommandContent.Split(";")(_firstIndex), "'", "''") & "','" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "','1900-01-01','1')")
+                        Replace(objControllerCommand.ControllerCommandContent.Split(";")(_firstIndex), "'", "''") & "','" & ControllerId & "','" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "','1900-01-01','1')")
                     MyExecuteNonQuery(_cmd)
 
                     _firstIndex = _firstIndex + 1
@@ -248,7 +248,7 @@ Public Class ControllerCommandManagement
             _firstIndex = 0
             Do While (_firstIndex < objControllerCommand.ControllerCommandContent.Split(";").Length - 1)
                 _cmd = New OleDbCommand("Insert into ControllerCommands(CommandContent,ControllerId,CreatedDate,ExecutionDate,Status) values('" & _
-                     Replace(objControllerCommand.ControllerCommandContent.Split(";")(_firstIndex), "'", "''") & "','" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "','1900-01-01','1')")
+                     Replace(objControllerCommand.ControllerCommandContent.Split(";")(_firstIndex), "'", "''") & "','" & objControllerCommand.ControllerId & "','" & Now.ToString("yyyy-MM-dd HH:mm:ss") & "','1900-01-01','1')")
                 MyExecuteNonQuery(_cmd)
 
                 _firstIndex = _firstIndex + 1

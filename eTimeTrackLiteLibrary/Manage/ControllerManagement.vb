@@ -586,7 +586,7 @@ Public Class ControllerManagement
             Dim ds As DataSet
             Dim cmd As OleDbCommand
             cmd = New OleDbCommand
-            cmd.CommandText = "SELECT" & NoofRecords & " * FROM ( " & vw_ControllerLogs & " )  a  where  ControllerLogsRecordStatus=1 and ControllersRecordStatus=1 order by ControllerName,LogDate  desc "
+            cmd.CommandText = "SELECT" & NoofRecords & " * FROM ( " & vw_ControllerLogs & " )  a  where " & FilterExpression & " ControllerLogsRecordStatus=1 and ControllersRecordStatus=1 order by ControllerName,LogDate  desc "
             ds = New DataSet
             MyFill(cmd, ds)
             objdataView = ds.Tables(0).DefaultView

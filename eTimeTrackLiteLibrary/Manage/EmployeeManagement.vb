@@ -43,7 +43,6 @@ Namespace Manage
                     Else
                         ObjEmployee.HolidayGroup = -1
                     End If
-                    ObjEmployee.Email = ObjOLEReader.Item("EmployeeCodeInDevice")
                     If IsDBNull(ObjOLEReader.Item("IsRecieveNotification")) = False And Not ObjOLEReader.Item("IsRecieveNotification") Is Nothing Then
                         ObjEmployee.IsRecieveNotification = ObjOLEReader.Item("IsRecieveNotification")
                     Else
@@ -476,7 +475,7 @@ Namespace Manage
                 MyFill(ObjOLECmd, ObjDataSet)
                 objdataview = ObjDataSet.Tables(0).DefaultView
             Catch ex As Exception
-                Return objError.Message = ex.Message
+                objError.Message = ex.Message
             Finally
                 UnloadDB(False)
             End Try
@@ -730,7 +729,7 @@ Namespace Manage
                     objEmployee1.Status = "Working"
                     objEmployee1.Designation = ""
                     objEmployee1.HolidayGroup = -1
-                    ImportEmployee(objEmployee1, LoginUserId)
+                    objError.Message = ImportEmployee(objEmployee1, LoginUserId)
                     EmployeeId = objEmployee1.EmployeeId
                 End If
                 dtrEmployee.Close()

@@ -166,6 +166,7 @@ Public Class ManualEntryManagement
             MyFill(mysqlcmd, dataset)
             objdataview = dataset.Tables(0).DefaultView
         Catch ex As Exception
+            objError = New Data.Common.ErrorObj
             objError.Message = ex.Message
         Finally
             UnloadDB()
@@ -220,6 +221,7 @@ Public Class ManualEntryManagement
             MyFill(mysqlcmd, dataset)
             objdataview = dataset.Tables(0).DefaultView
         Catch ex As Exception
+            objError = New Data.Common.ErrorObj
             objError.Message = ex.Message
         Finally
             UnloadDB()
